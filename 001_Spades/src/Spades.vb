@@ -75,7 +75,7 @@ Public Class Spades
         Call MarkWinningCards(ce.PlayerUp)
         For Each Card As PlayingCard In ce.ThisHand
             ' Each card marked SureWin, PartnerMayHaveWinner or Winner counts as one trick.
-            If Card.Status = CardStatus.SureWin Or Card.Status = CardStatus.PartnerMayHaveWinner Or Card.Status = CardStatus.Winner Then
+            If Card.Status = CardStatus.SureWinner Or Card.Status = CardStatus.PartnerMayHaveWinner Or Card.Status = CardStatus.Winner Then
                 TricksWon += 1
             End If
         Next
@@ -373,7 +373,7 @@ Public Class Spades
                         ' elsewhere, are SureWin; otherwise another seat could ruff, so
                         ' PartnerMayHaveWinner.
                         If uniqueSuit = ce.TrumpSuit Or numTrumpsNotHeld = 0 Then
-                            suitCards.Last.Status = CardStatus.SureWin
+                            suitCards.Last.Status = CardStatus.SureWinner
                         Else
                             suitCards.Last.Status = CardStatus.PartnerMayHaveWinner
                         End If
@@ -426,7 +426,7 @@ Public Class Spades
             ' Uses the xCard field as loop variable so the caller can read the card found; the
             ' plain Winner mark set for length does not count here.
             If xCard.Suit = suit Then
-                If xCard.Status = CardStatus.PartnerMayHaveWinner Or xCard.Status = CardStatus.SureWin Then
+                If xCard.Status = CardStatus.PartnerMayHaveWinner Or xCard.Status = CardStatus.SureWinner Then
                     Return True
                 End If
             End If
@@ -522,7 +522,7 @@ Public Class Spades
         Tt = 0
         ' Counts only SureWin marks among the cards the engine currently allows.
         For Each card As PlayingCard In ce.ValidCards
-            If card.Status = CardStatus.SureWin Then
+            If card.Status = CardStatus.SureWinner Then
                 Tt += 1
             End If
         Next
@@ -536,7 +536,7 @@ Public Class Spades
 
         For Each card As PlayingCard In ce.ValidCards
             ' First SureWin card in ValidCards order, or Nothing.
-            If card.Status = CardStatus.SureWin Then
+            If card.Status = CardStatus.SureWinner Then
                 Return card
             End If
         Next
@@ -553,7 +553,7 @@ Public Class Spades
             ' returned in ValidCards order; Nothing when none exists, including when every valid
             ' card is of the lead suit.
             If C.Suit <> ce.LeadSuit Then
-                If C.Status = CardStatus.SureWin And C.Suit <> ce.TrumpSuit Then Return C
+                If C.Status = CardStatus.SureWinner And C.Suit <> ce.TrumpSuit Then Return C
                 If C.Status = CardStatus.PartnerMayHaveWinner And C.Suit <> ce.TrumpSuit Then Return C
             End If
         Next
@@ -649,7 +649,7 @@ Public Class Spades
 
         For Each card As PlayingCard In ce.ThisHand
             If card.Suit = suit Then
-                If card.Status = CardStatus.SureWin Or card.Status = CardStatus.PartnerMayHaveWinner Then
+                If card.Status = CardStatus.SureWinner Or card.Status = CardStatus.PartnerMayHaveWinner Then
                     Return card
                 End If
             End If

@@ -32,6 +32,7 @@ Public Class CardEngine
         ''' up has no cards left and CheckIfWinner sets it once there is a winner.
         ''' </summary>
         ExitLoop = 6
+        Keypress = 7
     End Enum
     'Possible player positions
     Enum Position
@@ -567,12 +568,12 @@ Public Class CardEngine
     ''' <remarks>
     ''' </remarks>
     Public Sub ResumePlay(Optional ByVal param As String = "")
-        ' Single re-entry point after the engine stops. A Click wait moves to the next node first,
+        ' Single re-entry point after the engine stops. A Click or Keypress wait moves to the next node first,
         ' because the node that set it (ShowMessage or EndOfTrick) is finished; Bid, CardSelect
         ' and Answer re-run the current node, which then finds the stored value. While waiting for
         ' a card, or not waiting at all, table and message clicks do nothing.
         Select Case pWaitingFor
-            Case WaitFor.Click
+            Case WaitFor.Click, WaitFor.Keypress
                 pWaitingFor = WaitFor.None
                 PerformAction(GetNextActionNode())
             Case WaitFor.Bid
@@ -769,7 +770,8 @@ Public Class CardEngine
         'Set specific trump rank definitions, if any (can be all, some, or none)
         carr = GetNodeText(root, "RANK/TRUMPS").Split(COMMA)
         upperDiamonds = CShort(carr.GetUpperBound(0))
-        If upperDiamonds >= 0 Then
+        ' Split gives one empty entry when there is no TRUMPS list, which is skipped.
+        If upperDiamonds >= 0 And carr(0) <> "" Then
             For thisSuit = Suit.Diamonds To Suit.Spades
                 cardsuit = Deck.GetSuitLetter(thisSuit)
                 For x = 0 To upperDiamonds

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Members run from None = 0 to Lead = 7, and BaseSpecificGame.Suit repeats this order.
+''' Members run from None = 0 to HighTrumps = 8, and BaseSpecificGame.Suit repeats this order.
 ''' </summary>
 Public Enum Suit As Short
     None
@@ -10,6 +10,7 @@ Public Enum Suit As Short
     NoTrumps
     Trumps
     Lead
+    HighTrumps
 End Enum
 
 Public Enum CardStatus As Byte
@@ -18,4 +19,7 @@ Public Enum CardStatus As Byte
     PotentialWinner
     Winner
     SureWinner
+    PartnerMayHaveWinner
+    TrumpWinner
+    Loser
 End Enum

@@ -44,6 +44,7 @@ Public MustInherit Class BaseSpecificGame
         NoTrumps
         Trumps
         Lead
+        HighTrumps
     End Enum
 
     Public Property CardEngine() As CardEngine Implements CardSharpEngine.ISpecificGame.CardEngine
@@ -153,7 +154,7 @@ Public MustInherit Class BaseSpecificGame
     End Function
 
     Public Function CardsLeft(ByVal playno As Short) As Short
-        Return ce.Item(playno).CardsInHand.Count
+        Return ce.Player(playno).CardsInHand.Count
     End Function
 
     Public Function GetCard(ByVal face As String, ByVal suit As Suit) As PlayingCard
@@ -318,12 +319,12 @@ Public MustInherit Class BaseSpecificGame
         ' Reads Partner as a player number and looks that player up, giving the partner of the
         ' player whose turn it is. CardThisTrick may be Nothing, which PartnerWinningTrick checks
         ' before comparing.
-        Dim pl As CardPlayer = ce.Item(ce.Item(ce.PlayerUp).Partner)
+        Dim pl As CardPlayer = ce.Player(ce.Player(ce.PlayerUp).Partner)
         Return pl.CardThisTrick
     End Function
 
     Public Function PartnerWinningTrick() As Boolean
-        Dim pl As CardPlayer = ce.Item(ce.Item(ce.PlayerUp).Partner)
+        Dim pl As CardPlayer = ce.Player(ce.Player(ce.PlayerUp).Partner)
         If pl.CardThisTrick Is Nothing Then Return False
         Return ce.CardBeats(pl.CardThisTrick, ce.CardsThisTrick)
     End Function

@@ -173,10 +173,10 @@ Public Class Character
             ' Image is the only required element; without it the character cannot be drawn.
             If elt Is Nothing Then Return False
 
-            basePath = System.IO.Path.GetDirectoryName(defnFile)
+            basePath = System.IO.Path.GetDirectoryName(defnFile.Replace("\", "/"))
             ' The sprite sheet path is resolved relative to the folder holding the definition
             ' file.
-            baseImg = Image.FromFile(basePath & "\" & GetAttrib(elt, "src"))
+            baseImg = Image.FromFile((basePath & "\" & GetAttrib(elt, "src")).Replace("\", "/"))
             pWidth = GetNumAttrib(elt, "width")
             pHeight = GetNumAttrib(elt, "height")
 

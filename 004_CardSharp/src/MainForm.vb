@@ -497,7 +497,7 @@ Partial Public Class MainForm
             Else
                 If Table.Tag <> frm.TableImg Then
                     Table.Tag = frm.TableImg
-                    Table.BackgroundImage = Image.FromFile(appPath & "\Images\Table\" & Table.Tag)
+                    Table.BackgroundImage = Image.FromFile((appPath & "\Images\Table\" & Table.Tag).Replace("\", "/"))
                 End If
 
             End If
@@ -720,8 +720,9 @@ Partial Public Class MainForm
         ' hand without rebidding.
         Dim cmd As String = href(UBound(href))
 
-        ' Hidden before the command runs, since the engine may show a new message in the box.
-        ShowBox.Visible = False
+        ' Hidden before the command runs, since the engine may show a new message in the box; a
+        ' link answers a modal display, so cards can be clicked again.
+        InModalDisplay = False
         Try
             Select Case cmd
                 Case "ReplayBid"
@@ -1018,8 +1019,9 @@ Partial Public Class MainForm
 
 
     Private Function DynamicInstantiate(ByVal path As String, ByVal sNameSpace As String, ByVal sClassName As String) As Object
-        ' A path without a drive colon is taken as relative to the running assembly's folder.
-        If InStr(path, ":") = 0 Then
+        ' A path without a drive colon that is not rooted is taken as relative to the running
+        ' assembly's folder.
+        If InStr(path, ":") = 0 And Not IO.Path.IsPathRooted(path) Then
             Dim root As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase())
             ' CodeBase is a file URI, and GetDirectoryName turns it into a string starting with
             ' "file:\"; Mid from 7 removes those six characters.
@@ -1114,7 +1116,7 @@ Partial Public Class MainForm
             Else
                 ' set table background
                 If imgSrc.Length = 0 Then imgSrc = "GreenFelt.gif"
-                Table.BackgroundImage = Image.FromFile(appPath & "\Images\Table\" & imgSrc)
+                Table.BackgroundImage = Image.FromFile((appPath & "\Images\Table\" & imgSrc).Replace("\", "/"))
             End If
             ' An empty Tag marks a colour background for the options dialog and SavePreferences.
             Table.Tag = imgSrc

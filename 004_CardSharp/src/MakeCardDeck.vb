@@ -44,7 +44,7 @@ Public Class MakeCardDeck
     ''' in a box and stops the build, so the arrays hold only what was drawn before it.
     ''' </summary>
     Sub CreateCards(ByVal defnFile As String)
-        Dim path As String = System.IO.Path.GetDirectoryName(defnFile)
+        Dim path As String = System.IO.Path.GetDirectoryName(defnFile.Replace("\", "/"))
         ' open xml defintion file
         Dim app As New XmlDocument
         Try
@@ -59,7 +59,7 @@ Public Class MakeCardDeck
             ' The sprite sheet path is relative to the folder that holds the definition file, so
             ' the XML and its image must stay together.
             Dim bmStart As Bitmap = _
-            Image.FromFile(path & "\" & GetAttrib(node, "src"))
+            Image.FromFile((path & "\" & GetAttrib(node, "src")).Replace("\", "/"))
 
             ' make pip images
             Dim pipImg(4) As Rectangle

@@ -30,9 +30,8 @@ Public Class PlaySound
     ''' </summary>
     ''' <param name="fName">The name, inc. path of the file to be played</param>
     Public Shared Function PlayWavFile(ByVal fname As String) As Object
-        ' playsound with SND_Async flag
-        ' always return immediatetly
-        sndPlaySound(fname, SND_ASYNC)
+        ' SoundPlayer.Play always returns immediately
+        Call New System.Media.SoundPlayer(fname).Play()
     End Function
     ''' <summary>
     ''' Plays a wav file resource.
@@ -54,9 +53,8 @@ Public Class PlaySound
                 ' A VB array bound is its top index, so this allocates Length + 1 bytes.
                 Dim b(CInt(s.Length)) As Byte
                 s.Read(b, 0, CInt(Int(s.Length)))
-                ' 5 is SND_ASYNC + SND_MEMORY (1 + 4), so the call plays the byte buffer and
-                ' returns at once.
-                PlaySoundData(b, System.IntPtr.Zero, 5)
+                ' SoundPlayer.Play plays the byte buffer and returns at once.
+                Call New System.Media.SoundPlayer(New MemoryStream(b)).Play()
             End If
         Catch e As Exception
         End Try

@@ -359,6 +359,15 @@ Public Class UIProxy
         pb.Invalidate()
     End Sub
 
+    ''' <summary>
+    ''' Shows the choices not marked enabled="False" as links, as AskQuestion builds them; the
+    ''' clicked value reaches CardEngine.ResumePlay as the bid.
+    ''' </summary>
     Public Sub ShowBidOptions(ByVal node As System.Xml.XmlElement) Implements IUserInterfaceProxy.ShowBidOptions
+        Dim opts As New List(Of String)
+        For Each choice As XmlElement In node.ChildNodes
+            If choice.GetAttribute("enabled") <> "False" Then opts.Add(choice.GetAttribute("value"))
+        Next
+        AskQuestion(node.GetAttribute("mess"), String.Join(COMMA, opts))
     End Sub
 End Class

@@ -134,7 +134,7 @@ Public Class frmOptions
         Else
             'load into display
             Dim f As String = textureFiles(lstTextures.SelectedIndex - 1)
-            picTexture.BackgroundImage = System.Drawing.Image.FromFile(f)
+            picTexture.BackgroundImage = System.Drawing.Image.FromFile(f.Replace("\", "/"))
 
             'assign file
             Me.TableImg = System.IO.Path.GetFileName(f)

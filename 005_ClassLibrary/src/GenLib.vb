@@ -19,11 +19,13 @@ Public Class GenLib
 
         'CodeBase is in URL format so remove the protocol and server parts 
         If path.StartsWith("file:\") Then path = path.Substring(6)
+        If path.StartsWith("file:/") Then path = path.Substring(5)
 
         'Remove the bin folder from the end of the path
         If path.EndsWith("\bin") Then path = path.Substring(0, path.Length - 4)
         ' Assembly CodeBase is a URI, and the code expects GetDirectoryName to turn it into a form
         ' like file:\C:\App\bin; removing six characters and the trailing \bin then gives C:\App.
+        ' Under Mono the URI gives file:/App, and removing five characters gives /App.
         Return path
     End Function   'AppPath()
 
