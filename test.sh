@@ -13,6 +13,8 @@ dotnet build CardSharp.slnx
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* build/
 # A fresh user and machine registry, so the run starts as a first start of the trial.
 home=$(mktemp -d)
+# Sound goes to ALSA's null device, as this machine has no sound card.
+echo 'pcm.!default { type null }' > "$home/.asoundrc"
 Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 &
 xvfb=$!
 trap 'kill $xvfb; rm -rf "$home"' EXIT

@@ -1,6 +1,6 @@
 ' Stand-in for Internet Explorer's WebBrowser ActiveX control, a renderer that is not rebuilt here.
-' It shows a page as plain text: tags are dropped, br, p, tr and headings break the line, and each
-' <a href> becomes a link. Navigate raises BeforeNavigate2 first, as the real control did, and
+' It shows a page as plain text, one label a line: tags are dropped, br, p, tr and headings break
+' the line, and each <a href> becomes a link. Navigate raises BeforeNavigate2 first, as the real control did, and
 ' loads only if that is not cancelled: about:blank is empty, and a file path or file:// URL is read
 ' through the .NET file APIs. A clicked link navigates to its href joined to the current page's
 ' folder with a backslash. Document gives a late-bound body with innerHTML and doScroll.
@@ -20,7 +20,6 @@ Public Class AxWebBrowser
 
     Public Event BeforeNavigate2(ByVal sender As Object, ByVal e As DWebBrowserEvents2_BeforeNavigate2Event)
 
-    Private page As New LinkLabel
     Private pDocument As New HTMLDocument(Me)
     Private currentUrl As String = ""
     Private pOcxState As AxHost.State
@@ -28,10 +27,6 @@ Public Class AxWebBrowser
     Public Sub New()
         BackColor = Color.White
         AutoScroll = True
-        page.AutoSize = True
-        page.Location = New Point(4, 4)
-        Controls.Add(page)
-        AddHandler page.LinkClicked, AddressOf Page_LinkClicked
     End Sub
 
     Public Property OcxState() As AxHost.State
@@ -103,16 +98,31 @@ Public Class AxWebBrowser
                 text.Append(vbCrLf)
             End If
         Next
-        page.MaximumSize = New Size(Math.Max(Width - 24, 50), 0)
-        page.Text = text.ToString
-        page.Links.Clear()
-        For i As Integer = 0 To links.Count - 1
-            page.Links.Add(links(i).Start, links(i).Length, targets(i))
+        ' One LinkLabel a line, since Mono's LinkLabel measures at most 32 pieces of text.
+        Controls.Clear()
+        Dim top As Integer = 4
+        Dim lineStart As Integer = 0
+        For Each line As String In text.ToString.Split(New String() {vbCrLf}, StringSplitOptions.None)
+            Dim label As New LinkLabel
+            label.AutoSize = True
+            label.MaximumSize = New Size(Math.Max(Width - 24, 50), 0)
+            label.Location = New Point(4, top)
+            label.Text = line
+            label.Links.Clear()
+            For i As Integer = 0 To links.Count - 1
+                If links(i).Start >= lineStart And links(i).Start < lineStart + line.Length Then
+                    label.Links.Add(links(i).Start - lineStart, links(i).Length, targets(i))
+                End If
+            Next
+            AddHandler label.LinkClicked, AddressOf Page_LinkClicked
+            Controls.Add(label)
+            top += label.Height
+            lineStart += line.Length + vbCrLf.Length
         Next
     End Sub
 
     Friend Sub ScrollToEnd()
-        AutoScrollPosition = New Point(0, page.Height)
+        If Controls.Count Then ScrollControlIntoView(Controls(Controls.Count - 1))
     End Sub
 End Class
 
