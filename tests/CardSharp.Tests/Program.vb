@@ -31,6 +31,10 @@ Module Program
         Return obj.GetType.GetField(name, flags).GetValue(obj)
     End Function
 
+    Sub SetMember(ByVal obj As Object, ByVal name As String, ByVal value As Object)
+        obj.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(obj, value)
+    End Sub
+
     Function CallPrivate(ByVal obj As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
         Return obj.GetType.GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(obj, args)
     End Function
@@ -60,9 +64,7 @@ Module Program
                                For Each f As Form In Application.OpenForms
                                    If Not f.Modal Then Continue For
                                    If f.GetType.Name.Contains("MessageBox") Then
-                                       For Each c As Control In f.Controls
-                                           If c.Text.Length Then texts.Add(c.Text)
-                                       Next
+                                       texts.Add(CStr(Member(f, "msgbox_text")))
                                        f.Close()
                                    Else
                                        answer(f)
