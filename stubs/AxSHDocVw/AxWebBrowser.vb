@@ -1,6 +1,6 @@
 ' Stand-in for Internet Explorer's WebBrowser ActiveX control, a renderer that is not rebuilt here.
 ' It shows a page as plain text, one label a line: tags are dropped, br, p, tr and headings break
-' the line, and each <a href> becomes a link. Navigate raises BeforeNavigate2 first, as the real control did, and
+' the line, a table cell is followed by a space, and each <a href> becomes a link. Navigate raises BeforeNavigate2 first, as the real control did, and
 ' loads only if that is not cancelled: about:blank is empty, and a file path or file:// URL is read
 ' through the .NET file APIs. A clicked link navigates to its href joined to the current page's
 ' folder with a backslash. Document gives a late-bound body with innerHTML and doScroll.
@@ -96,6 +96,8 @@ Public Class AxWebBrowser
                 linkStart = -1
             ElseIf tag = "br" Or tag = "p" Or tag = "tr" Or Regex.IsMatch(tag, "^h[1-6]$") Then
                 text.Append(vbCrLf)
+            ElseIf tag = "td" And part.Groups(1).Value = "/" Then
+                text.Append(" ")
             End If
         Next
         ' One LinkLabel a line, since Mono's LinkLabel measures at most 32 pieces of text.

@@ -53,10 +53,10 @@ Module Program
     End Sub
 
     ''' <summary>
-    ''' Runs action, closing each message box that opens meanwhile and handing any other dialog to
-    ''' answer; gives the texts of the message boxes.
+    ''' Runs action, answering each message box that opens meanwhile with the button reply (or
+    ''' closing it) and handing any other dialog to answer; gives the texts of the message boxes.
     ''' </summary>
-    Function AnswerDialogs(ByVal action As Action, Optional ByVal answer As Action(Of Form) = Nothing) As List(Of String)
+    Function AnswerDialogs(ByVal action As Action, Optional ByVal answer As Action(Of Form) = Nothing, Optional ByVal reply As String = "") As List(Of String)
         Dim texts As New List(Of String)
         Dim t As New Timer
         t.Interval = 50
@@ -65,6 +65,9 @@ Module Program
                                    If Not f.Modal Then Continue For
                                    If f.GetType.Name.Contains("MessageBox") Then
                                        texts.Add(CStr(Member(f, "msgbox_text")))
+                                       For Each b As Button In CType(Member(f, "buttons"), Button())
+                                           If b IsNot Nothing AndAlso b.Text.Replace("&", "") = reply Then b.PerformClick()
+                                       Next
                                        f.Close()
                                    Else
                                        answer(f)
@@ -79,6 +82,25 @@ Module Program
             t.Stop()
         End Try
         Return texts
+    End Function
+
+    Sub ClickToolbar(ByVal frm As MainForm, ByVal button As String)
+        CallPrivate(frm, "ToolBar_ButtonClick", frm, New ToolBarButtonClickEventArgs(CType(Member(frm, button), ToolBarButton)))
+    End Sub
+
+    ''' <summary>
+    ''' Opens the game named in Prefs.xml, starts a new game, and bids the hint for the human, so
+    ''' the table waits for his first card; he clicks even a single legal card.
+    ''' </summary>
+    Function StartTable(ByVal game As String, Optional ByVal prefs As String = "") As MainForm
+        Dim frm As MainForm = StartMainForm("<CurrentGameId>" & game & "</CurrentGameId><Speed cardplay='10' bid='10'/>" & prefs)
+        Dim ce As CardEngine = Engine(frm)
+        SetMember(ce, "AutoPlayOne", False)
+        ClickMenu(frm, "mnuActNewGame")
+        Do While ce.WaitingFor = CardEngine.WaitFor.Bid
+            ClickLink(frm, ce.SpecificGame.GetBid(True))
+        Loop
+        Return frm
     End Function
 End Module
 

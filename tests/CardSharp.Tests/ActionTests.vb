@@ -1,0 +1,86 @@
+Public Class ActionTests
+
+    <Fact>
+    Public Sub NewGameAsksBeforeAbortingAGameInProgress()
+        Dim frm As MainForm = StartTable("Spades")
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            Dim dealt As String = GameTable.Names(ce.Player(1).CardsDealt)
+            Dim asked As List(Of String) = AnswerDialogs(Sub() ClickMenu(frm, "mnuActNewGame"), reply:="No")
+            Assert.Equal({"OK to abort current game?"}, asked.ToArray)
+            Assert.Equal(CardEngine.WaitFor.Card, ce.WaitingFor)
+            Assert.Equal(dealt, GameTable.Names(ce.Player(1).CardsDealt))
+            ' Yes, from the toolbar button, deals a new game up to the human's bid.
+            asked = AnswerDialogs(Sub() ClickToolbar(frm, "tbNewGame"), reply:="Yes")
+            Assert.Equal({"OK to abort current game?"}, asked.ToArray)
+            Assert.Equal(CardEngine.WaitFor.Bid, ce.WaitingFor)
+            Assert.Equal(3, ce.BidHistory.Count)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HintSpeaksTheBidAndHighlightsACard()
+        Dim frm As MainForm = StartMainForm("<CurrentGameId>Spades</CurrentGameId><Speed cardplay='10' bid='10'/>")
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            SetMember(ce, "AutoPlayOne", False)
+            ClickMenu(frm, "mnuActNewGame")
+            Dim balloon As Label = CType(ce.Player(1).UISpeechBox, Label)
+            Dim bid As String = ce.SpecificGame.GetBid(True)
+            Dim ways() As Action = {Sub() ClickMenu(frm, "mnuActHint"),
+                                    Sub() CallPrivate(frm, "MainForm_KeyPress", frm, New KeyPressEventArgs("h"c)),
+                                    Sub() ClickToolbar(frm, "tbHint")}
+            For Each way As Action In ways
+                balloon.Text = ""
+                way()
+                Assert.Equal(bid, balloon.Text)
+            Next
+            Assert.Equal(CardEngine.WaitFor.Bid, ce.WaitingFor)
+            ClickLink(frm, bid)
+            Assert.Empty(AnswerDialogs(Sub() ClickMenu(frm, "mnuActHint")))
+            Assert.Equal(CardEngine.WaitFor.Card, ce.WaitingFor)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TakeBackAndRestartReplayTheSameCards()
+        Dim frm As MainForm = StartTable("Spades")
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            Dim dealt As String = GameTable.Names(ce.Player(1).CardsDealt)
+            For Each takeBack As Action In {Sub() ClickMenu(frm, "mnuActTakeBack"), Sub() ClickToolbar(frm, "tbUndo")}
+                ClickLegalCard(frm)
+                Assert.Equal(1S, ce.TrickCnt)
+                takeBack()
+                Assert.Equal(0S, ce.TrickCnt)
+                Assert.Equal(dealt, GameTable.Names(ce.Player(1).CardsInHand))
+                Assert.Equal(CardEngine.WaitFor.Card, ce.WaitingFor)
+            Next
+            ClickLegalCard(frm)
+            ClickMenu(frm, "mnuActRestart")
+            Assert.Equal(0S, ce.TrickCnt)
+            Assert.Equal(dealt, GameTable.Names(ce.Player(1).CardsInHand))
+            Assert.Equal(CardEngine.WaitFor.Bid, ce.WaitingFor)
+            ' The end-of-hand page links replay the hand and take its score back.
+            For Each link As String In {"ReplayBid", "Replay"}
+                Do Until Status(frm) = "Click the table to go on"
+                    Select Case ce.WaitingFor
+                        Case CardEngine.WaitFor.Bid : ClickLink(frm, ce.SpecificGame.GetBid(True))
+                        Case CardEngine.WaitFor.Card : ClickLegalCard(frm)
+                        Case Else : ClickTable(frm)
+                    End Select
+                Loop
+                Assert.NotEqual(0S, ce.Player(1).Score)
+                ClickLink(frm, link)
+                Assert.Equal(0S, ce.Player(1).Score)
+                Assert.Equal(dealt, GameTable.Names(ce.Player(1).CardsInHand))
+            Next
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+End Class
