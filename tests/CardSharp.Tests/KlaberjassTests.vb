@@ -26,6 +26,9 @@ Public Class KlaberjassTests
                     hands += 1
                     Assert.Equal(ce.FinalBid, ce.TrumpSuit.ToString)
                     Assert.Contains(ce.Player(1).Id & " and " & ce.Player(3).Id, PageText(frm))
+                    ' The page's Scores link puts the totals on the scoreboard.
+                    ClickLink(frm, "Scores")
+                    Assert.Equal(CStr(ce.Player(2).Score + ce.Player(4).Score), CType(Member(frm, "scoreTotal"), Label())(2).Text)
                 End Sub))
             Assert.True(hands > 0)
             Dim winner As CardPlayer = ce.Player(ce.Winner)

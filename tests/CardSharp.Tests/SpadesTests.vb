@@ -16,6 +16,9 @@ Public Class SpadesTests
                           End Function,
                      Sub()
                          hands += 1
+                         ' The end-of-hand page has its $ placeholders filled.
+                         Assert.DoesNotContain("$", PageText(frm))
+                         Assert.Contains("End of hand", PageText(frm))
                          For team As Short = 1 To 2
                              Dim bid As Integer = CInt(ce.Player(team).LastBid) + CInt(ce.Player(team + 2S).LastBid)
                              Dim won As Integer = ce.Player(team).TricksWon + ce.Player(team + 2S).TricksWon
