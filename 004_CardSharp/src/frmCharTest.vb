@@ -56,6 +56,8 @@ Public Class frmCharTest
         charFile = appPath & "\Chars\" & cbChars.Text & ".xml"
         ' If loading fails, the new character stays hidden and the animation list is not refilled.
         If Not character.Load(charFile) Then Exit Sub
+        ' Animation is enabled before showing, so that showing starts the idle timer Play needs.
+        character.EnableAnimation = True
         character.Visible = True
         PopulateAnimations()
     End Sub
