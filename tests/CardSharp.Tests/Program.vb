@@ -75,6 +75,9 @@ Module Program
                                    Exit For
                                Next
                            End Sub
+        ' A closed MainForm calls Application.Exit, whose quit message would end the next modal
+        ' loop at once; DoEvents takes it first.
+        Application.DoEvents()
         t.Start()
         Try
             action()
