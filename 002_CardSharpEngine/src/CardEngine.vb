@@ -568,9 +568,10 @@ Public Class CardEngine
     ''' <remarks>
     ''' </remarks>
     Public Sub ResumePlay(Optional ByVal param As String = "")
-        ' Single re-entry point after the engine stops. A Click or Keypress wait moves to the next node first,
-        ' because the node that set it (ShowMessage or EndOfTrick) is finished; Bid, CardSelect
-        ' and Answer re-run the current node, which then finds the stored value. While waiting for
+        ' Single re-entry point after the engine stops. A Click or Keypress wait moves to the next
+        ' node first, because the node that set it (ShowMessage, EndOfTrick or a Specific action)
+        ' is finished; Bid, CardSelect and Answer re-run the current node, which then finds the
+        ' stored value. While waiting for
         ' a card, or not waiting at all, table and message clicks do nothing.
         Select Case pWaitingFor
             Case WaitFor.Click, WaitFor.Keypress

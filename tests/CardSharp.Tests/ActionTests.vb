@@ -83,4 +83,27 @@ Public Class ActionTests
             frm.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub HiddenMenusPlayAllShowAnalysisAndMarkWinners()
+        Dim frm As MainForm = StartMainForm("<CurrentGameId>Spades</CurrentGameId><Speed cardplay='10' bid='10'/>")
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            ClickMenu(frm, "mnuViewAnal")
+            Assert.True(CType(Member(frm, "panSide"), Panel).Visible)
+            ClickMenu(frm, "mnuActNewGame")
+            ' Computer Play All bids and plays for the human too, up to the end of the trick.
+            ClickMenu(frm, "mnuActComputer")
+            Assert.False(ce.Player(1).Human)
+            Assert.Equal(CardEngine.WaitFor.Click, ce.WaitingFor)
+            Assert.Equal(1S, ce.TrickCnt)
+            Dim analysis As String = PageText(frm, "BrowserAnal")
+            For seat As Short = 1 To 4
+                Assert.Contains(ce.Player(seat).Id & ": " & ce.Player(seat).CardThisTrick.Name, analysis)
+            Next
+            Assert.Empty(AnswerDialogs(Sub() ClickMenu(frm, "mnuViewWinners")))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
 End Class

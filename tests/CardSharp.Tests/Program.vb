@@ -135,11 +135,11 @@ Module Play
     End Function
 
     ''' <summary>
-    ''' The text that ShowBox shows, a line each.
+    ''' The text that ShowBox, or another browser, shows, a line each.
     ''' </summary>
-    Function PageText(ByVal frm As MainForm) As String
+    Function PageText(ByVal frm As MainForm, Optional ByVal browser As String = "ShowBox") As String
         Dim text As String = ""
-        For Each line As LinkLabel In CType(Member(frm, "ShowBox"), Control).Controls
+        For Each line As LinkLabel In CType(Member(frm, browser), Control).Controls
             text &= line.Text & vbLf
         Next
         Return text
