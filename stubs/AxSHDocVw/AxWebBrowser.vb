@@ -1,9 +1,10 @@
 ' Stand-in for Internet Explorer's WebBrowser ActiveX control, a renderer that is not rebuilt here.
 ' It shows a page as plain text, one label a line: tags are dropped, br, p, tr and headings break
-' the line, a table cell is followed by a space, and each <a href> becomes a link. Navigate raises BeforeNavigate2 first, as the real control did, and
-' loads only if that is not cancelled: about:blank is empty, and a file path or file:// URL is read
-' through the .NET file APIs. A clicked link navigates to its href joined to the current page's
-' folder with a backslash. Document gives a late-bound body with innerHTML and doScroll.
+' the line, a table cell is followed by a space, and each <a href> becomes a link. Navigate raises
+' BeforeNavigate2 first, as the real control did, and loads only if that is not cancelled:
+' about:blank is empty, and a file path or file:// URL is read through the .NET file APIs. A
+' clicked link navigates to its href joined to the current page's folder with a backslash.
+' Document gives a late-bound body with innerHTML and doScroll.
 
 Public Class DWebBrowserEvents2_BeforeNavigate2Event
     Public uRL As Object
@@ -78,8 +79,7 @@ Public Class AxWebBrowser
         Dim text As New Text.StringBuilder
         Dim linkStart As Integer = -1
         Dim href As String = ""
-        Dim links As New List(Of LinkArea)
-        Dim targets As New List(Of String)
+        Dim links As New List(Of LinkLabel.Link)
         html = Regex.Replace(html, "<(script|style)[^>]*>.*?</\1>", "", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         For Each part As Match In Regex.Matches(html, "<(/?)(\w+)([^>]*)>|[^<]+")
             If Not part.Value.StartsWith("<") Then
@@ -91,8 +91,7 @@ Public Class AxWebBrowser
                 href = Regex.Match(part.Groups(3).Value, "href\s*=\s*['""]?([^'"" >]*)", RegexOptions.IgnoreCase).Groups(1).Value
                 linkStart = text.Length
             ElseIf tag = "a" And linkStart >= 0 Then
-                links.Add(New LinkArea(linkStart, text.Length - linkStart))
-                targets.Add(href)
+                links.Add(New LinkLabel.Link(linkStart, text.Length - linkStart, href))
                 linkStart = -1
             ElseIf tag = "br" Or tag = "p" Or tag = "tr" Or Regex.IsMatch(tag, "^h[1-6]$") Then
                 text.Append(vbCrLf)
@@ -100,8 +99,11 @@ Public Class AxWebBrowser
                 text.Append(" ")
             End If
         Next
-        ' One LinkLabel a line, since Mono's LinkLabel measures at most 32 pieces of text.
-        Controls.Clear()
+        ' One LinkLabel a line, since Mono's LinkLabel measures at most 32 pieces of text; the
+        ' labels of the last page are disposed, which takes them off the control.
+        While Controls.Count
+            Controls(0).Dispose()
+        End While
         Dim top As Integer = 4
         Dim lineStart As Integer = 0
         For Each line As String In text.ToString.Split(New String() {vbCrLf}, StringSplitOptions.None)
@@ -111,9 +113,9 @@ Public Class AxWebBrowser
             label.Location = New Point(4, top)
             label.Text = line
             label.Links.Clear()
-            For i As Integer = 0 To links.Count - 1
-                If links(i).Start >= lineStart And links(i).Start < lineStart + line.Length Then
-                    label.Links.Add(links(i).Start - lineStart, links(i).Length, targets(i))
+            For Each link As LinkLabel.Link In links
+                If link.Start >= lineStart And link.Start < lineStart + line.Length Then
+                    label.Links.Add(link.Start - lineStart, link.Length, link.LinkData)
                 End If
             Next
             AddHandler label.LinkClicked, AddressOf Page_LinkClicked
