@@ -467,10 +467,12 @@ Public Class CardEngine
     ''' <remarks>
     ''' </remarks>
     Public Sub RestartHand(Optional ByVal rebid As Boolean = True)
-        ' Undoes this hand's addition to the totals if AccumScores already ran, then jumps back to
-        ' PlayHand with ExistingHand set, so the following ShuffleDeck rewinds rather than
-        ' shuffles and DealCards restores the same hands without moving the dealer.
+        ' Takes every card off the table and undoes this hand's addition to the totals if
+        ' AccumScores already ran, then jumps back to PlayHand with ExistingHand set, so the
+        ' following ShuffleDeck rewinds rather than shuffles and DealCards restores the same
+        ' hands without moving the dealer.
         UI.UpdateStatusLine("", 1)
+        UI.HideCard(Nothing)
         Dim i As Short
         Dim restartNode As XmlElement
         'If already did a Add Score, need to remove this
@@ -518,7 +520,7 @@ Public Class CardEngine
 
         ' Each card still on the table goes back to its owner and one entry is dropped from the
         ' end of pCardsPlayed, which holds because trick cards are the most recent ones added
-        ' there.
+        ' there; the trick then holds no cards.
         For i = 1 To numPlayers
             trickCard = pPlayer(i).CardThisTrick
             If Not (trickCard Is Nothing) Then
@@ -527,6 +529,7 @@ Public Class CardEngine
                 pCardsPlayed.RemoveLast()
             End If
         Next i
+        pCardsThisTrick.Clear()
         'need to reset the score
         If pTrickWinner > 0 Then
             ' The Trick object saved by EndOfTrick holds the lead player and each player's
@@ -538,7 +541,6 @@ Public Class CardEngine
                 ' One card per player leaves the winner's CardsWon pile, matching the numPlayers
                 ' cards EndOfTrick added to it.
                 pPlayer(pTrickWinner).CardsWon.RemoveLast()
-                pCardsPlayed.RemoveLast()
             Next i
             pPlayer(pTrickWinner).TricksWon -= 1
             pTrickHistory.Remove(pTrickCnt)

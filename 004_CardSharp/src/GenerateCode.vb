@@ -79,9 +79,9 @@ Public Class GenerateCode
             MsgBox("Cannot open " & OutFile)
             Exit Sub
         End If
-        Dim regionptr As Short
+        Dim regionptr As Integer
         regionptr = InStr(generated, "#Region")
-        Dim endptr As Short
+        Dim endptr As Integer
         endptr = InStr(generated, "#End")
         If regionptr = 0 Or endptr <= regionptr Then
             MsgBox("Cannot find place to insert generated code")
@@ -146,9 +146,9 @@ Public Class GenerateCode
             MsgBox("Cannot open " & OutFile)
             Exit Sub
         End If
-        Dim regionptr As Short
+        Dim regionptr As Integer
         regionptr = InStr(generated, "#Region")
-        Dim endptr As Short
+        Dim endptr As Integer
         endptr = InStr(generated, "#End")
         If regionptr = 0 Or endptr <= regionptr Then
             MsgBox("Cannot find place to insert generated code")

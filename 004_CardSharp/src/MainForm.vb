@@ -97,7 +97,7 @@ Partial Public Class MainForm
             pModalDisplay = value
 
             If pModalDisplay Then
-                lastMessage = StatusBar.Text
+                lastMessage = StatusBar.Panels(0).Text
                 StatusBar.Panels(0).Text = "Click table to continue"
             Else
                 StatusBar.Panels(0).Text = lastMessage

@@ -90,8 +90,17 @@ Public Class UIProxy
             RaiseEvent GameEnded()
         End If
     End Sub
+    ''' <summary>
+    ''' With no card, every card of the deck that has a picture box is hidden.
+    ''' </summary>
     Sub HideCard(Optional ByVal card As PlayingCard = Nothing) Implements IUserInterfaceProxy.HideCard
-        If card Is Nothing Then Exit Sub
+        If card Is Nothing Then
+            For cardNo As Short = 1 To 52
+                card = CE.Deck.GetCard(cardNo)
+                If card IsNot Nothing AndAlso card.UIObj IsNot Nothing Then CType(card.UIObj, PictureBox).Visible = False
+            Next
+            Exit Sub
+        End If
         Dim pb As PictureBox = CType(card.UIObj, PictureBox)
         pb.Visible = False
     End Sub

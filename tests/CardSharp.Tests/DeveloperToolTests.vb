@@ -40,13 +40,15 @@ Public Class DeveloperToolTests
             "<logic id='LeadLogic'><comment>Lead logic</comment>" &
             "<rule forsuit='nontrump'><comment>Lead an ace</comment><play>Ace(suit)</play></rule>" &
             "<rule><c>spadesout GT 0</c><play>LowestCard()</play></rule></logic></rules>")
-        IO.File.WriteAllText(target, "Class Game" & vbLf & "#Region ""Generated""" & vbLf & "old code" & vbLf & "#End Region" & vbLf & "End Class" & vbLf)
+        ' A target longer than 32,767 characters, as the games' sources are.
+        Dim head As String = "Class Game" & vbLf & "' " & New String("x"c, 40000) & vbLf
+        IO.File.WriteAllText(target, head & "#Region ""Generated""" & vbLf & "old code" & vbLf & "#End Region" & vbLf & "End Class" & vbLf)
         Dim messages As List(Of String) = AnswerDialogs(Sub() Call New GenerateCode().CardPlayCode(rules, target))
         Assert.Equal({"Successfully generated code in " & target}, messages.ToArray)
         Dim code As String = String.Join(vbCrLf, {"", "' Lead logic", "Private Sub LeadLogic()", "Dim suit as Suit",
             "For suit = 1 to 4", "If suit <> ce.TrumpSuit Then", "Comment = ""Lead an ace""", "ThisCard = Ace(suit)",
             "If Not ThisCard is Nothing then Exit Sub", "End If", "Next",
             "If ce.StillOut(Suit.Spades) > 0 Then", "ThisCard = LowestCard()", "End If", "End Sub", "", ""})
-        Assert.Equal("Class Game" & vbLf & "#Region ""Generated""" & vbLf & code & "#End Region" & vbLf & "End Class" & vbLf, IO.File.ReadAllText(target))
+        Assert.Equal(head & "#Region ""Generated""" & vbLf & code & "#End Region" & vbLf & "End Class" & vbLf, IO.File.ReadAllText(target))
     End Sub
 End Class

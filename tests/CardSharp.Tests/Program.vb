@@ -100,9 +100,7 @@ Module Program
         Dim ce As CardEngine = Engine(frm)
         SetMember(ce, "AutoPlayOne", False)
         ClickMenu(frm, "mnuActNewGame")
-        Do While ce.WaitingFor = CardEngine.WaitFor.Bid
-            ClickLink(frm, ce.SpecificGame.GetBid(True))
-        Loop
+        PlayUntil(frm, Function() ce.WaitingFor <> CardEngine.WaitFor.Bid)
         Return frm
     End Function
 End Module
@@ -162,6 +160,21 @@ Module Play
             End If
         Next
         Throw New InvalidOperationException("No card can be clicked")
+    End Sub
+
+    ''' <summary>
+    ''' Plays as the human until done: bids the hint, plays the first legal card, or clicks the
+    ''' table.
+    ''' </summary>
+    Sub PlayUntil(ByVal frm As MainForm, ByVal done As Func(Of Boolean))
+        Dim ce As CardEngine = Engine(frm)
+        Do Until done()
+            Select Case ce.WaitingFor
+                Case CardEngine.WaitFor.Bid : ClickLink(frm, ce.SpecificGame.GetBid(True))
+                Case CardEngine.WaitFor.Card : ClickLegalCard(frm)
+                Case Else : ClickTable(frm)
+            End Select
+        Loop
     End Sub
 
     ''' <summary>
