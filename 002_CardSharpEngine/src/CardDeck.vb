@@ -228,7 +228,8 @@ Public Class CardDeck
     Public Function GetShuffledDeck() As String
         Dim x As Short
         ' Produces names in dealing order, such as "7H,AS,2D", which SetShuffledDeck can read
-        ' back.
+        ' back; "" until there is a dealing order.
+        If shuffledCards(1) Is Nothing Then Return ""
         GetShuffledDeck = shuffledCards(1).Name
         For x = 2 To maxThisGame
             GetShuffledDeck = GetShuffledDeck & "," & shuffledCards(x).Name

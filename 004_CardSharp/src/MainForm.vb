@@ -956,14 +956,15 @@ Partial Public Class MainForm
             ' cards undealt
             Dim undealt As XmlElement = node.SelectSingleNode("Deck")
             If undealt IsNot Nothing Then
-                ' The undealt rest of the shuffled deck, present only when the save had undealt
-                ' cards.
+                ' The whole dealing order of the shuffled deck, present once the deck had one.
                 CE.Deck.SetShuffledDeck(undealt.InnerText)
             End If
 
-            ' ui
+            ' ui: the loaded game is a game in progress, as a started one is
             mnuActions.Enabled = True
             mnuView.Enabled = True
+            mnuFileSave.Enabled = True
+            gameInProgress = True
 
             ' now restart at last bidding
             CE.RestartHand(False)
@@ -1003,7 +1004,9 @@ Partial Public Class MainForm
             End If
             xmlStr += "</Player>"
         Next
-        If CE.Deck.UndealtCards Then
+        ' The deck is kept even when all its cards are dealt, since a game that restarts from
+        ' the deck deals the hand again from it.
+        If CE.Deck.GetShuffledDeck.Length Then
             xmlStr += "<Deck>" & CE.Deck.GetShuffledDeck & "</Deck>"
         End If
         xmlStr += "</Game></CardSharpGame>"

@@ -56,6 +56,9 @@ Public Class ViewAndFileTests
             Assert.Equal(120S, ce.Player(2).Score)
             Assert.Equal(dealt, GameTable.Names(ce.Player(1).CardsInHand))
             Assert.Equal(CardEngine.WaitFor.Bid, ce.WaitingFor)
+            ' The loaded game is a game in progress: it can be saved, and New asks first.
+            Assert.True(CType(Member(frm, "mnuFileSave"), MenuItem).Enabled)
+            Assert.Equal({"OK to abort current game?"}, AnswerDialogs(Sub() ClickMenu(frm, "mnuActNewGame"), reply:="No").ToArray)
         Finally
             frm.Close()
         End Try
@@ -63,6 +66,35 @@ Public Class ViewAndFileTests
         Try
             Dim refused As List(Of String) = AnswerDialogs(Sub() ClickMenu(frm, "mnuFileLoad"), Sub(dialog) ChooseFile(frm, "OpenFileDialog", file))
             Assert.Equal({"Saved game not for Klaberjass"}, refused.ToArray)
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KlaberjassSavedAfterTheFullDealLoadsItsOwnHands()
+        Dim file As String = IO.Path.Combine(AppFolder, "Saved Games", "klaberjass.csg")
+        IO.File.Delete(file)
+        Dim frm As MainForm = StartTable("Klaberjass")
+        Dim hands As New List(Of String)
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            For seat As Short = 1 To 4
+                hands.Add(GameTable.Names(ce.Player(seat).CardsDealt))
+            Next
+            AnswerDialogs(Sub() ClickMenu(frm, "mnuFileSave"), Sub(dialog) ChooseFile(frm, "SaveFileDialog", file))
+        Finally
+            frm.Close()
+        End Try
+        ' A new start deals the saved five cards and, after the bidding, the saved three.
+        frm = StartMainForm(Nothing)
+        Try
+            Dim ce As CardEngine = Engine(frm)
+            Assert.Empty(AnswerDialogs(Sub() ClickMenu(frm, "mnuFileLoad"), Sub(dialog) ChooseFile(frm, "OpenFileDialog", file)))
+            PlayUntil(frm, Function() ce.WaitingFor <> CardEngine.WaitFor.Bid)
+            For seat As Short = 1 To 4
+                Assert.Equal(hands(seat - 1), GameTable.Names(ce.Player(seat).CardsDealt))
+            Next
         Finally
             frm.Close()
         End Try
