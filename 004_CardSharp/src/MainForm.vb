@@ -1149,8 +1149,8 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Rewrites the whole preferences file from the current fields; only the name is escaped for
-    ''' XML.
+    ''' Rewrites the preferences file from the current fields, keeping the Game elements that
+    ''' SaveGamePrefs added to it; only the name is escaped for XML.
     ''' </summary>
     Private Sub SavePreferences()
         ' write xml file of user prefs
@@ -1189,6 +1189,13 @@ Partial Public Class MainForm
         ' Write errors are ignored, leaving the old file in place.
         Try
             xml.LoadXml(xmlString.ToString)
+            If IO.File.Exists(appPath & "\Prefs.xml") Then
+                Dim oldPrefs As New XmlDocument
+                oldPrefs.Load(appPath & "\Prefs.xml")
+                For Each game As XmlNode In oldPrefs.DocumentElement.SelectNodes("Game")
+                    xml.DocumentElement.AppendChild(xml.ImportNode(game, True))
+                Next
+            End If
             xml.Save(appPath & "\Prefs.xml")
         Catch ex As Exception
 

@@ -63,7 +63,7 @@ Public Class PreferenceTests
 
     <Fact>
     Public Sub GamePreferencesRenameAndReAvatarTheComputerSeats()
-        Dim frm As MainForm = StartMainForm("<CurrentGameId>Spades</CurrentGameId>")
+        Dim frm As MainForm = StartMainForm("<CurrentGameId>Spades</CurrentGameId><Speed cardplay='10' bid='10'/>")
         Try
             AnswerDialogs(Sub() ClickMenu(frm, "mnuGamePref"),
                           Sub(pick)
@@ -74,6 +74,16 @@ Public Class PreferenceTests
                               CType(Member(pick, "btnOK"), Button).PerformClick()
                           End Sub)
             Assert.Equal("Zed", CType(Engine(frm).Player(2).UICaption, Label).Text)
+            ' They outlast a General Preferences save and a switch to another game and back.
+            AnswerDialogs(Sub() ClickMenu(frm, "mnuGenPref"), Sub(options) CType(Member(options, "btnOK"), Button).PerformClick())
+            For Each game As String In {"Klaberjass", "Spades"}
+                AnswerDialogs(Sub() ClickMenu(frm, "mnuFileOpen"),
+                              Sub(dialog)
+                                  CType(Member(dialog, "lstGames"), ListBox).SelectedItem = game
+                                  CType(Member(dialog, "btnPlay"), Button).PerformClick()
+                              End Sub, reply:="Yes")
+            Next
+            Assert.Equal("Zed", Engine(frm).Player(2).Id)
             frm.Close()
             frm = StartMainForm(Nothing)
             Assert.Equal("Zed", Engine(frm).Player(2).Id)
@@ -98,8 +108,9 @@ Public Class PreferenceTests
             Dim ce As CardEngine = Engine(frm)
             ClickMenu(frm, "mnuActNewGame")
             Dim lines() As String = IO.File.ReadAllLines(said)
+            ' In English: espeak-ng's voice file of English (Great Britain).
             For seat As Short = 2 To 4
-                Assert.Contains(lines, Function(line) line.EndsWith(" " & ce.Player(seat).LastBid))
+                Assert.Contains(lines, Function(line) line.EndsWith(" -v gmw/en " & ce.Player(seat).LastBid))
             Next
         Finally
             Environment.SetEnvironmentVariable("PATH", path)
