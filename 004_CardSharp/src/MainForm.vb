@@ -1006,8 +1006,9 @@ Partial Public Class MainForm
         Next
         ' The deck is kept even when all its cards are dealt, since a game that restarts from
         ' the deck deals the hand again from it.
-        If CE.Deck.GetShuffledDeck.Length Then
-            xmlStr += "<Deck>" & CE.Deck.GetShuffledDeck & "</Deck>"
+        Dim deckOrder As String = CE.Deck.GetShuffledDeck
+        If deckOrder.Length Then
+            xmlStr += "<Deck>" & deckOrder & "</Deck>"
         End If
         xmlStr += "</Game></CardSharpGame>"
 
