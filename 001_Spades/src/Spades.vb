@@ -740,7 +740,7 @@ Public Class Spades
             End If
 
             ' --- do we have a singleton
-            If HaveSingleton() And ce.NumberInSuit(ce.TrumpSuit, Nothing) Then
+            If HaveSingleton() And ce.NumberInSuit(ce.TrumpSuit, Nothing) > 0 Then
                 Comment = "Lead singleton to trump later"
                 ThisCard = LowCard(xSuit)
                 If Not (ThisCard Is Nothing) Then

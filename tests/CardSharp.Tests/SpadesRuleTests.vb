@@ -53,6 +53,22 @@ Public Class SpadesRuleTests
     End Sub
 
     <Fact>
+    Public Sub LeadsASingletonWhileHoldingSpades()
+        ' Two spades and a singleton diamond: the diamond goes first, to ruff that suit later.
+        ce.LeadPlayer = 1
+        ce.PlayerUp = 1
+        ce.Player(1).CardThisTrick = Nothing
+        For Each seat As Short In {1S, 3S}
+            ce.Player(seat).Bid.Clear()
+            ce.Player(seat).Bid.Add("3")
+            ce.Player(seat).TricksWon = 0
+        Next
+        ce.ThisHand = table.Deal(1, "7D,2S,3S,2H,4H,6H,8H,9H,3C,5C,6C,8C,9C")
+        SetMember(ce, "pValidCards", ce.GetValidCards())
+        Assert.Equal("7D", ce.SpecificGame.GetLeadCard().Name)
+    End Sub
+
+    <Fact>
     Public Sub HandScoresBagsAndNil()
         ' Team 1 bids 6 and takes 8: 82, and its tenth bag costs 100. Team 2 bids 4 and takes 5.
         ce.Player(1).ScoreOther = 8
