@@ -61,7 +61,8 @@ Public Class CardDeck
             If shuffledCards(1) Is Nothing Then
                 Return 0
             Else
-                Return CShort(maxThisGame - currCardNo)
+                ' Calls of GetNextCard past the end move the pointer on, so the count stops at 0.
+                Return CShort(Math.Max(maxThisGame - currCardNo, 0))
             End If
         End Get
     End Property
@@ -267,8 +268,8 @@ Public Class CardDeck
 
     Public Function NextCardInSuit(ByVal card As PlayingCard) As PlayingCard
         Dim followingCard As PlayingCard
-        ' The highest card number ends the set, so no card follows it.
-        If card.Number = maxThisGame Then
+        ' The highest card number, the ace of spades, ends the set, so no card follows it.
+        If card.Number = MAXCARDS Then
             Return Nothing
         Else
             followingCard = GetCard(CShort(card.Number + 1))
@@ -290,6 +291,9 @@ Public Class CardDeck
             Return Nothing
         Else
             precedingCard = GetCard(CShort(card.Number - 1))
+            If precedingCard Is Nothing Then
+                Exit Function 'Below the lowest face the deck defines
+            End If
             ' Stepping back into the previous block, such as from 2C (14) to AD (13), gives
             ' Nothing.
             If precedingCard.Suit <> card.Suit Then
@@ -336,9 +340,9 @@ Public Class CardDeck
 
 
         For x = 1 To maxThisGame
-            ' Next(maxThisGame) returns 0 to maxThisGame - 1, so y runs from 1 to maxThisGame and
-            ' a card may swap with itself.
-            y = CShort(Int(numgen.Next(maxThisGame) + 1))
+            ' Next(x, maxThisGame + 1) returns x to maxThisGame, so each card swaps with itself or
+            ' a card not yet placed, and every order is equally likely.
+            y = CShort(numgen.Next(x, maxThisGame + 1))
             'Swap
             temp = shuffledCards(x)
             shuffledCards(x) = shuffledCards(y)

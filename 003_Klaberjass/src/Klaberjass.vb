@@ -330,7 +330,8 @@ Public Class Klaberjass
                 i += 1
             End If
         Loop
-        If Not c Is Nothing Then Return c
+        ' c still holds the high card of the last suit checked when no suit passed.
+        If ok Then Return c
 
         ' i need to lead a low card somewhere and hope partner does something ////////////
         i = 1
@@ -360,7 +361,7 @@ Public Class Klaberjass
                 i += 1
             End If
         Loop
-        If c Is Nothing Then c = ce.ThisHand.Item(0)
+        If Not ok Then c = ce.ThisHand.Item(0)
 
         Return c
 

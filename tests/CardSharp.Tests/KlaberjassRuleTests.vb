@@ -63,6 +63,37 @@ Public Class KlaberjassRuleTests
     End Sub
 
     <Fact>
+    Public Sub TheShortDeckStepsWithinItsSuitsAndShufflesEvenly()
+        Dim deck As CardDeck = ce.Deck
+        ' 7H is card 32 of the 52 numbers, as many as this deck holds; 7D has none below it.
+        Assert.Same(deck.GetCard("8H"), deck.NextCardInSuit(deck.GetCard("7H")))
+        Assert.Null(deck.NextCardInSuit(deck.GetCard("AS")))
+        Assert.Null(deck.PrevCardInSuit(deck.GetCard("7D")))
+        ' The second card and the last one come first in a deal about equally often.
+        Dim first As New Dictionary(Of String, Integer) From {{"8D", 0}, {"AS", 0}}
+        For i As Integer = 1 To 6400
+            deck.Shuffle(If(i = 1, 1, 0))
+            Dim name As String = deck.GetNextCard().Name
+            If first.ContainsKey(name) Then first(name) += 1
+        Next
+        Assert.InRange(first("8D") - first("AS"), -60, 60)
+    End Sub
+
+    <Fact>
+    Public Sub LeadsLowWhenNoSideSuitCanBeEstablished()
+        ' The ace of spades is high, but with only two spades unseen it is kept; no suit has a
+        ' low card to lead either, so the first card of the hand, 7D, goes.
+        Array.Clear(CType(Member(ce, "VoidInSuit"), Array), 0, 25)
+        ce.CardsPlayed.Clear()
+        ce.LeadPlayer = 1
+        ce.PlayerUp = 1
+        ce.Player(1).CardThisTrick = Nothing
+        ce.ThisHand = table.Deal(1, "7D,7H,9S,JS,QS,KS,10S,AS")
+        ce.GetValidCards()
+        Assert.Equal("7D", game.GetLeadCard().Name)
+    End Sub
+
+    <Fact>
     Public Sub SequencesScoreForTheBestSideOnly()
         table.Deal(1, "7H,8H,9H,JC,AC,7S,9S,JD")
         table.Deal(2, "10S,JS,QS,KS,7D,9D,8C,10C")
