@@ -80,6 +80,8 @@ Public Class Character
         End Get
         Set(ByVal Value As Boolean)
             pEnableAnimation = Value
+            ' Enabling animation on a shown character starts idling, as showing it does.
+            If pEnableAnimation And pVisible Then InitiateIdling()
         End Set
     End Property
 
@@ -89,6 +91,7 @@ Public Class Character
         End Get
         Set(ByVal Value As Boolean)
             pUseTTS = Value
+            If pUseTTS Then SetVoice(pTTSVoice)
         End Set
     End Property
 
@@ -111,8 +114,8 @@ Public Class Character
         End Get
         Set(ByVal Value As Short)
             pTTSSpeed = Value
-            ' Voice exists only if SetVoice has run, which happens when TTS is on, so the rate
-            ' is applied only in that case.
+            ' Voice exists only if SetVoice has run, which happens whenever TTS is turned on, so
+            ' the rate is applied only in that case.
             If pUseTTS Then Voice.Rate = pTTSSpeed
             modified = True
         End Set
@@ -218,16 +221,19 @@ Public Class Character
     End Function
 
     ''' <summary>
-    ''' Stops idling and drops the composed bitmap; the PictureBox keeps showing whatever image
-    ''' it last received.
+    ''' Stops idling and any running animation and drops the composed bitmap; the PictureBox keeps
+    ''' showing whatever image it last received.
     ''' </summary>
     Public Sub Unload()
         If Not (timer Is Nothing) Then timer.Enabled = False
+        If Not (animThread Is Nothing) Then
+            If animThread.IsAlive Then animThread.Abort()
+        End If
         bm = Nothing
     End Sub
 
     Public Sub Refresh()
-        DrawBaseImage()
+        If Not (bm Is Nothing) Then DrawBaseImage()
     End Sub
 
     ''' <summary>
@@ -328,17 +334,22 @@ Public Class Character
     Private Sub DrawBaseImage()
         Dim imgRect As New Rectangle(0, 0, bm.Width, bm.Height)
 
-        gr.DrawImage(bmBack, 0, 0)
-        gr.DrawImage(baseImg, imgRect, imgRect, GraphicsUnit.Pixel)
-        pPicture.Image = bm
+        ' The animation thread and the timer or UI thread take turns on the one bitmap.
+        SyncLock Me
+            gr.DrawImage(bmBack, 0, 0)
+            gr.DrawImage(baseImg, imgRect, imgRect, GraphicsUnit.Pixel)
+            pPicture.Image = bm
+        End SyncLock
         pPicture.BorderStyle = BorderStyle.Fixed3D
     End Sub
 
     ''' <summary>
-    ''' Each call creates a new timer, which the WithEvents field hooks to timer_Elapsed.
+    ''' Each call replaces the timer with a new one, which the WithEvents field hooks to
+    ''' timer_Elapsed.
     ''' </summary>
     Private Sub InitiateIdling()
         'Set the character into the first idling state, and initiate the timer
+        If Not (timer Is Nothing) Then timer.Dispose()
         timer = New System.Timers.Timer()
         idleLevel = 0
         idleStart = Now
@@ -411,13 +422,15 @@ Public Class Character
             pt = GetPointAttrib(currFrameNode, "at")
             drect = New Rectangle(pt.X, pt.Y, srect.Width, srect.Height)
 
-            'Do we reset the background image?
-            If GetBoolAttrib(currFrameNode, "clear") Then
-                gr.DrawImage(bmBack, drect, drect, GraphicsUnit.Pixel)
-            End If
+            SyncLock Me
+                'Do we reset the background image?
+                If GetBoolAttrib(currFrameNode, "clear") Then
+                    gr.DrawImage(bmBack, drect, drect, GraphicsUnit.Pixel)
+                End If
 
-            gr.DrawImage(baseImg, drect, srect, GraphicsUnit.Pixel)
-            pPicture.Image = bm
+                gr.DrawImage(baseImg, drect, srect, GraphicsUnit.Pixel)
+                pPicture.Image = bm
+            End SyncLock
 
             'Suspend the thread for "duration" milliseconds
             ms = GetNumAttrib(currFrameNode, "duration")
@@ -451,6 +464,8 @@ Public Class Character
         br = New LinearGradientBrush(New Point(51, 0), New Point(51, 124), Color.Cornsilk, Color.MidnightBlue)
         r = New Rectangle(0, 0, pWidth, pHeight)
         gr.FillRectangle(br, r)
+        br.Dispose()
+        gr.Dispose()
     End Sub
 
     ''' <summary>

@@ -112,7 +112,7 @@ Partial Public Class MainForm
     ''' built, and LoadPreferences needs the back bitmaps from CreateAllCards and may open a game,
     ''' which needs the wired engine.
     ''' </summary>
-    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load, StatusBar.Click
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         appPath = ApplicationPath()
 
         Try
@@ -254,6 +254,7 @@ Partial Public Class MainForm
         Dim g As Graphics = pic.CreateGraphics
         Dim b As New SolidBrush(Drawing.Color.FromArgb(100, col.R, col.G, col.B))
         g.FillRectangle(b, 1, 1, CE.Deck.CardWidth - 2, CE.Deck.CardHeight - 2)
+        b.Dispose()
         g.Dispose()
     End Sub
 
@@ -1114,12 +1115,12 @@ Partial Public Class MainForm
             Dim imgSrc As String = GetAttrib(node, "src")
             Dim col As String = GetAttrib(node, "backcolor")
             ' A colour is used only when there is no image name and a colour is given; otherwise
-            ' the image, GreenFelt.gif by default, is loaded.
+            ' the image, GreenFelt.gif by default or when the named one is gone, is loaded.
             If imgSrc.Length = 0 And col.Length Then
                 Table.BackColor = XMLFunctions.ConvertToColor(col)
             Else
                 ' set table background
-                If imgSrc.Length = 0 Then imgSrc = "GreenFelt.gif"
+                If imgSrc.Length = 0 OrElse Not IO.File.Exists(appPath & "\Images\Table\" & imgSrc) Then imgSrc = "GreenFelt.gif"
                 Table.BackgroundImage = Image.FromFile((appPath & "\Images\Table\" & imgSrc).Replace("\", "/"))
             End If
             ' An empty Tag marks a colour background for the options dialog and SavePreferences.
@@ -1128,6 +1129,8 @@ Partial Public Class MainForm
             ' cards
             node = CType(xml.DocumentElement.SelectSingleNode("Cards"), XmlElement)
             selectedBack = GetNumAttrib(node, "back")
+            ' A back the card images no longer hold falls back to the first.
+            If selectedBack < 0 Or selectedBack > bmBack.GetUpperBound(0) Then selectedBack = 0
             ' Needs bmBack from CreateAllCards; the chosen back replaces the default put in slot 0
             ' there.
             bmCards(0) = bmBack(selectedBack)

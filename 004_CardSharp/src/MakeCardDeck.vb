@@ -101,8 +101,9 @@ Public Class MakeCardDeck
                         GraphicsUnit.Pixel)
                     ' Width and height minus one keep the right and bottom border lines inside the
                     ' bitmap, e.g. at x = 71 on a 72-wide card.
-                    g.DrawRectangle(New Pen(Color.Black, 1), 0, 0, _
+                    g.DrawRectangle(Pens.Black, 0, 0, _
                         cardWidth - 1, cardHeight - 1)
+                    g.Dispose()
                     MakeCornersTransparent(bmBack(numBacks))
                     numBacks += 1
                 End If
@@ -115,7 +116,7 @@ Public Class MakeCardDeck
             ' gives 48.
             Dim bmPip As New Bitmap(cardWidth, halfHeight)
             Dim gp As Graphics = Graphics.FromImage(bmPip)
-            Dim rct As Rectangle = New Rectangle(0, 0, cardWidth - 1, halfHeight - 1)
+            Dim rct As Rectangle = New Rectangle(0, 0, cardWidth, halfHeight)
 
             ' The outer loop runs suits 1 to 4 and the inner loop every Cards/Card, so each face
             ' definition is reused for all four suits with that suit's colour and pip.
@@ -219,12 +220,15 @@ Public Class MakeCardDeck
 
                     ' now draw the a rectangle to indicate the edge of the card
                     ' and which cannot be bled
-                    g.DrawRectangle(New Pen(Color.Black, 1), 0, 0, _
+                    g.DrawRectangle(Pens.Black, 0, 0, _
                         cardWidth - 1, cardHeight - 1)
+                    g.Dispose()
 
                     MakeCornersTransparent(bmCards(crd))
                 Next
             Next
+            ' The sprite sheet is released, and its file with it.
+            bmStart.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

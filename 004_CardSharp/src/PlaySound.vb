@@ -53,6 +53,7 @@ Public Class PlaySound
                 ' A VB array bound is its top index, so this allocates Length + 1 bytes.
                 Dim b(CInt(s.Length)) As Byte
                 s.Read(b, 0, CInt(Int(s.Length)))
+                s.Close()
                 ' SoundPlayer.Play plays the byte buffer and returns at once.
                 Call New System.Media.SoundPlayer(New MemoryStream(b)).Play()
             End If

@@ -106,10 +106,6 @@ Public Class frmOptions
                 End If
             End If
         Next
-        ' Selecting the item raises lvPlayers_SelectedIndexChanged before the voice list below is
-        ' filled.
-        If Me.lvPlayers.Items.Count > 0 Then Me.lvPlayers.Items(0).Selected = True
-
         'add voices
         Dim Voice As SpeechLib.ISpeechObjectToken
         ' If SAPI cannot be created or enumerated, a placeholder entry stands in for the voice
@@ -122,12 +118,17 @@ Public Class frmOptions
         Catch ex As Exception
             cbVoices.Items.Add("(None available)")
         End Try
+
+        ' Selecting the item raises lvPlayers_SelectedIndexChanged, which finds its voice in the
+        ' list filled above.
+        If Me.lvPlayers.Items.Count > 0 Then Me.lvPlayers.Items(0).Selected = True
     End Sub
 
     ''' <summary>
     ''' Rows are offset by one from textureFiles: selecting row 3 loads textureFiles(2).
     ''' </summary>
     Private Sub lstTextures_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstTextures.SelectedIndexChanged
+        Dim shown As Image = picTexture.BackgroundImage
         If Me.lstTextures.SelectedIndex = 0 Then
             'clear out display
             picTexture.BackgroundImage = Nothing
@@ -139,6 +140,8 @@ Public Class frmOptions
             'assign file
             Me.TableImg = System.IO.Path.GetFileName(f)
         End If
+        ' The preview shown before is released, and its file with it.
+        If Not (shown Is Nothing) Then shown.Dispose()
     End Sub
 
     ''' <summary>

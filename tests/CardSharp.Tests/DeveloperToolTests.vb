@@ -30,6 +30,29 @@ Public Class DeveloperToolTests
     End Sub
 
     <Fact>
+    Public Sub CharacterAnimatesAndSpeaksWhicheverSettingComesFirst()
+        Dim ch As New Character(New PictureBox)
+        Assert.True(ch.Load(IO.Path.Combine(AppFolder, "Chars", "Anne.xml")))
+        ' Shown before its animation is enabled, it still idles and plays.
+        ch.Visible = True
+        ch.EnableAnimation = True
+        ch.Play("Speak")
+        Assert.True(CType(Member(ch, "animThread"), Threading.Thread).Join(5000))
+        Assert.True(CType(Member(ch, "timer"), System.Timers.Timer).Enabled)
+        ' Unloaded while it plays, its frames stop, and a refresh draws nothing.
+        ch.Play("Speak")
+        ch.Unload()
+        Assert.True(CType(Member(ch, "animThread"), Threading.Thread).Join(5000))
+        ch.Refresh()
+        ' A voice named before speech is turned on is taken up when it is.
+        Dim speaker As New Character(New PictureBox)
+        speaker.TTSVoice = "English"
+        speaker.UseTTS = True
+        speaker.TTSSpeed = 3
+        Assert.True(speaker.UseTTS)
+    End Sub
+
+    <Fact>
     Public Sub CardPlayCodeWritesTheRulesBetweenTheRegionLines()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName)
         IO.Directory.CreateDirectory(folder)

@@ -2,12 +2,14 @@ Public Class PreferenceTests
 
     <Fact>
     Public Sub GeneralPreferencesTakeEffectAndSurviveARestart()
+        firstVoiceTestable = False
         Dim charFile As String = IO.Path.Combine(AppFolder, "Chars", "Anne.xml")
         Dim character As String = IO.File.ReadAllText(charFile)
         Dim frm As MainForm = StartMainForm("<CurrentGameId>Spades</CurrentGameId>")
         Try
             Dim messages As List(Of String) = AnswerDialogs(Sub() ClickMenu(frm, "mnuGenPref"), AddressOf ChangeEverything)
             Assert.Equal({"Card backs will change on next hand", "Card size will change on program restart"}, messages.ToArray)
+            Assert.True(firstVoiceTestable)
             Assert.Equal(Color.Navy, CType(Member(frm, "Table"), Panel).BackColor)
             Assert.Equal("Ann", CType(Engine(frm).Player(1).UICaption, Label).Text)
             frm.Close()
@@ -31,6 +33,11 @@ Public Class PreferenceTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Whether the Characters tab opened with the first character's voice ready to test.
+    ''' </summary>
+    Private firstVoiceTestable As Boolean
+
     Private Sub ChangeEverything(ByVal options As Form)
         Dim control As Func(Of String, Object) = Function(name) Member(options, name)
         CType(control("tMyName"), TextBox).Text = "Ann"
@@ -50,6 +57,7 @@ Public Class PreferenceTests
         CType(control("rbSizeSmall"), RadioButton).Checked = True
         tabs.SelectedTab = CType(control("tabPlayers"), TabPage)
         CallPrivate(options, "TabControl_Click", tabs, EventArgs.Empty)
+        firstVoiceTestable = CType(control("btnSpeechTest"), Button).Enabled
         For Each item As ListViewItem In CType(control("lvPlayers"), ListView).Items
             item.Selected = (item.Text = "Anne")
         Next

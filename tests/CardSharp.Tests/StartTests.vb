@@ -13,6 +13,10 @@ Public Class StartTests
             Assert.Equal(Today, New Licencing().GetLoadDate("GALDEVIO CardSharp", "cs"))
             ' A trial under 14 days enables New Game and Select Card Game.
             Assert.True(CType(Member(frm, "mnuFileOpen"), MenuItem).Enabled)
+            ' A click on the status bar leaves the started program as it is.
+            Dim browser As Object = Member(frm, "webForm")
+            CallPrivate(Member(frm, "StatusBar"), "OnClick", EventArgs.Empty)
+            Assert.Same(browser, Member(frm, "webForm"))
         Finally
             frm.Close()
         End Try
