@@ -176,9 +176,9 @@ errtrap:
         i = 1
         Dim ptr As Integer = 1
         ' Element numbers 0 and 1 both give the first element, because the loop needs i < elem to
-        ' move at all; delimiters are matched here one character at a time.
+        ' move at all; a delimiter of several characters, such as vbCrLf, is stepped over whole.
         While i < elem
-            If Mid(source, ptr, 1) = Delim Then i = i + 1
+            If Mid(source, ptr, Len(Delim)) = Delim Then i = i + 1 : ptr = ptr + Len(Delim) - 1
             ptr = ptr + 1
             If ptr > sourcelen Then Exit While
         End While
@@ -252,9 +252,9 @@ errtrap:
         Else
             Try
                 If fname.StartsWith("file://") Then fname = fname.Substring(7)
-                Dim r As StreamReader = New StreamReader(fname)
-                GetFile = r.ReadToEnd
-                r.Close()
+                Using r As StreamReader = New StreamReader(fname)
+                    GetFile = r.ReadToEnd
+                End Using
             Catch ex As Exception      'file not found or some other error
                 ' A missing or unreadable file gives "", the same as an empty file, so callers
                 ' cannot tell the two apart.
@@ -327,8 +327,9 @@ errtrap:
         Dim filenames As String = ""
         Dim wkdir As String
         ' Returned names are built as full paths from the folder part of the pattern, e.g.
-        ' "C:\Data\*.csv" gives a wkdir of "C:\Data\".
-        wkdir = GetPath(filepat) & "\"
+        ' "C:\Data\*.csv" gives a wkdir of "C:\Data\"; a pattern without one gives bare names.
+        wkdir = GetPath(filepat)
+        If Len(wkdir) Then wkdir &= "\"
         'Get matching filenames in starting dir
         fname = Dir(filepat, 0)
         ' Dir with attribute 0 returns normal files only; each later Dir() call with no arguments
@@ -395,7 +396,8 @@ errtrap:
         Dim filenames As String
         Dim wkdir As String
         filenames = ""
-        wkdir = GetPath(filepat) & "\"
+        wkdir = GetPath(filepat)
+        If Len(wkdir) Then wkdir &= "\"
         ' Unlike GetFileList, this returns bare names without folder paths and never recurses; in
         ' folder mode the file-name part of filepat is ignored, and every subfolder is listed.
         If Folders Then
@@ -469,7 +471,7 @@ errtrap:
     ' =====================================================================================
     Public Shared Function GetTagText(ByVal txt As String, ByVal tag As String) As String
         Dim data As String = ""
-        Dim tagpos As Short, pos As Short
+        Dim tagpos As Integer, pos As Integer
 
         ' The start tag is found case-insensitively, by prefix and including any attributes, so
         ' "<" & tag also matches a longer element name that begins with tag.

@@ -146,6 +146,7 @@ Public Class XMLFunctions
             attr = ""
         End If
 
+        If BaseNode Is Nothing Then Return ("")
         Node = BaseNode.SelectSingleNode(path)
         If Node Is Nothing Then Return ("")
         ' With an attribute part, the element must exist and the attribute value is returned, or
@@ -324,9 +325,9 @@ endupd:
         ' A null BaseNode leaves without setting a result, so Nothing is returned rather than "".
         If BaseNode Is Nothing Then Exit Function
 
-        ' The search is depth-first in document order, and each child is fully searched before its
-        ' next sibling is checked.
-        For Each Node In BaseNode.ChildNodes
+        ' The search is depth-first in document order over child elements only, and each child is
+        ' fully searched before its next sibling is checked.
+        For Each Node In BaseNode.SelectNodes("*")
             If Node.LocalName = NodeName Then
                 'Found it - set value 
                 path = NodeName
@@ -367,7 +368,7 @@ endupd:
                 careerino = Node.LocalName & "/" & careerino    'If we are an only child, dont need a #
             Else
                 LevelNo = 1
-                For Each NodeChild In ParentNode.ChildNodes
+                For Each NodeChild In ParentNode.SelectNodes("*")
                     If NodeChild.LocalName = Node.LocalName Then
                         If NodeChild Is Node Then Exit For    ' found node, exit with current count
                         LevelNo = LevelNo + 1
