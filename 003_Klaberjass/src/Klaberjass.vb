@@ -330,7 +330,7 @@ Public Class Klaberjass
                 i += 1
             End If
         Loop
-        ' c still holds the high card of the last suit checked when no suit passed.
+        ' Only a suit that passed is led; c may still hold the high card of one that failed.
         If ok Then Return c
 
         ' i need to lead a low card somewhere and hope partner does something ////////////
