@@ -7,15 +7,14 @@ Imports CardSharpEngine
 ''' re-mark every seat's winning cards before each trick and note when a spade has been played.
 ''' MarkWinningCards sets the card Status values that GetBid, LeadCard and FollowCard read; GetBid
 ''' calls it directly and BeforeTrick refreshes it for all seats. LeadCard and FollowCard hand their
-''' choice back through the ThisCard field, and some helpers pass results through the xSuit and
-''' xCard fields rather than return values. Seats 1 and 3 form one team and seats 2 and 4 the other,
-''' with team scores and bag counts kept on players 1 and 2.
+''' choice back through the ThisCard field, and some helpers pass results through the singletonSuit
+''' and winningCard fields rather than return values. Seats 1 and 3 form one team and seats 2 and 4
+''' the other, with team scores and bag counts kept on players 1 and 2.
 ''' </summary>
 Public Class Spades
     Inherits CardSharpEngine.BaseSpecificGame
 
     Const COMMA As Char = ","
-    Private TrumpName As String
     ''' <summary>
     ''' Card chosen by LeadCard or FollowCard; those subs return nothing, and GetLeadCard and
     ''' GetFollowCard read this field right after calling them.
@@ -24,13 +23,13 @@ Public Class Spades
     ''' <summary>
     ''' Suit found by HaveSingleton, kept here so LeadCard can lead from it right after the check.
     ''' </summary>
-    Private xSuit As Suit
+    Private singletonSuit As Suit
     ''' <summary>
     ''' Loop variable of HaveWinner, left pointing at the winning card it found; LeadCard and
     ''' FollowCard read it straight after a True result, so no other HaveWinner call may come
     ''' between.
     ''' </summary>
-    Private xCard As PlayingCard
+    Private winningCard As PlayingCard
     ''' <summary>
     ''' False from InitNewHand until AfterTrick sees a spade played; LeadRule and the spade leads in
     ''' LeadCard depend on it.
@@ -66,8 +65,6 @@ Public Class Spades
     Public Overrides Function GetBid(Optional ByVal hint As Boolean = False) As String
 
         Dim TricksWon As Int16 = 0
-        Dim TricksLost As Int16
-        Dim numSureWinners As Int16
         Dim NumSpades As Int16
         Dim suit As Suit
 
@@ -222,14 +219,14 @@ Public Class Spades
 
         ' Team tricks and bids combine seats 1 and 3, and seats 2 and 4; a Nil bidder's tricks
         ' still count toward the team total.
-        Dim hand1 As Short = CShort(ce.Player(1).TricksWon + ce.Player(3).TricksWon)
-        Dim hand2 As Short = CShort(ce.Player(2).TricksWon + ce.Player(4).TricksWon)
+        Dim tricks1 As Short = ce.Player(1).TricksWon + ce.Player(3).TricksWon
+        Dim tricks2 As Short = ce.Player(2).TricksWon + ce.Player(4).TricksWon
         Dim bid1 As Short = CShort(ce.Player(1).LastBid()) + _
           CShort(ce.Player(3).LastBid())
         Dim bid2 As Short = CShort(ce.Player(2).LastBid()) + _
            CShort(ce.Player(4).LastBid())
-        Dim diff As Short = CShort(hand1 - bid1)
-        Dim tricksbid As Short
+        Dim diff As Short = tricks1 - bid1
+        Dim team As Short
         Dim player As Short
         Dim Entry As Short
 
@@ -241,7 +238,7 @@ Public Class Spades
             ' Making the bid scores ten per trick won plus one point per overtrick, and each
             ' overtrick is added to the team's bag count. Example: bid 5, won 7 gives 70 + 2 = 72
             ' and two bags.
-            Entry = CShort(10 * hand1)
+            Entry = CShort(10 * tricks1)
             If diff > 0 Then
                 Entry += diff
                 ce.Player(1).ScoreOther += diff
@@ -256,14 +253,14 @@ Public Class Spades
         End If
         ce.Player(1).ScoreThisHand = Entry
         ' Player 2
-        diff = CShort(hand2 - bid2)
+        diff = tricks2 - bid2
         ' Same scoring rules for the team of seats 2 and 4.
         If diff < 0 Then
             Entry = CShort(-10 * bid2)
         Else
-            Entry = CShort(10 * hand2)
+            Entry = CShort(10 * tricks2)
             If diff > 0 Then
-                Entry += CShort(diff)
+                Entry += diff
                 ce.Player(2).ScoreOther += diff
                 If ce.Player(2).ScoreOther >= 10 Then
                     Entry -= 100
@@ -274,7 +271,7 @@ Public Class Spades
         End If
         ce.Player(2).ScoreThisHand = Entry
         ' To handle Nil bids
-        For player = 1 To CType(4, Short)
+        For player = 1 To 4
             ' Each Nil bid adds 100 to the team's hand score if that player took no tricks, or
             ' subtracts 100 otherwise, on top of the team score worked out above.
             If ce.Player(player).LastBid() = "0" Then
@@ -285,11 +282,11 @@ Public Class Spades
                 End If
                 ' Seats 3 and 4 map onto the team scores kept on players 1 and 2.
                 If player > 2 Then
-                    tricksbid = CShort(player - 2)
+                    team = CShort(player - 2)
                 Else
-                    tricksbid = player
+                    team = player
                 End If
-                ce.Player(tricksbid).ScoreThisHand += diff
+                ce.Player(team).ScoreThisHand += diff
                 Message &= ce.Player(player).Id & " gets " & CStr(diff) & " for Nil bid. "
             End If
         Next
@@ -305,13 +302,12 @@ Public Class Spades
 
 
         Dim card As PlayingCard
-        Dim sureLast As Short
-        Dim lowCard As Short
+        Dim highestOut As Short
         Dim num As Short
-        Dim hitCard As Short
+        Dim otherSeat As Short
         Dim hand As CardCollection = ce.Player(playNo).CardsInHand
         Dim pile As CardCollection = ce.CardsPlayed
-        Dim uniqueSuit As Suit
+        Dim thisSuit As Suit
         Dim suitCards As CardCollection
         Dim numTrumpsNotHeld As Short
 
@@ -326,40 +322,40 @@ Public Class Spades
         End If
 
         ' --- Check for SureWinners in each suit
-        For uniqueSuit = 1 To 4
-            suitCards = ce.GetCardsInSuit(uniqueSuit, hand, False)
+        For thisSuit = 1 To 4
+            suitCards = ce.GetCardsInSuit(thisSuit, hand, False)
             If suitCards.Count > 0 Then
                 ' --- go thru the deck from top down to the 1st card the hand does not have 
                 ' --- nor has been played on this trick
-                lowCard = 0
-                ' Walks the deck from the top of the suit downward; lowCard becomes the rank of
+                highestOut = 0
+                ' Walks the deck from the top of the suit downward; highestOut becomes the rank of
                 ' the highest card neither in this hand nor in CardsPlayed, or stays 0 if every
                 ' card is accounted for.
-                card = ce.Deck.LastCardInSuit(uniqueSuit)
+                card = ce.Deck.LastCardInSuit(thisSuit)
                 While Not (card Is Nothing)
                     If Not suitCards.Have(card) And Not pile.Have(card) Then
-                        lowCard = card.Rank
+                        highestOut = card.Rank
                         Exit While
                     End If
                     card = ce.Deck.PrevCardInSuit(card)
                 End While
 
                 ' --- run thru all other hands to check if someone is out of this suit
-                For hitCard = 1 To ce.NumberPlayers
+                For otherSeat = 1 To ce.NumberPlayers
                     ' Stops at the first other seat not known to be void in the suit; only when
-                    ' the loop runs to completion does hitCard end at NumberPlayers + 1.
-                    If hitCard <> playNo Then
-                        If Not ce.IsVoid(hitCard, uniqueSuit) Then
+                    ' the loop runs to completion does otherSeat end at NumberPlayers + 1.
+                    If otherSeat <> playNo Then
+                        If Not ce.IsVoid(otherSeat, thisSuit) Then
                             Exit For    ' --- but not void in this suit, finish with it
                         End If
                     End If
                 Next
 
                 ' --- if all others are void in this suit, every card in it wins
-                If hitCard > ce.NumberPlayers Then
+                If otherSeat > ce.NumberPlayers Then
                     ' No other seat can follow, so every card held in the suit is treated as
                     ' highest.
-                    lowCard = 0
+                    highestOut = 0
                 End If
 
                 ' do this loop if there are cards in the suit
@@ -367,12 +363,12 @@ Public Class Spades
 
                     ' If last card in the suit is not below the highest outstanding card,
                     ' mark it as a winner
-                    If suitCards.Last.Rank >= lowCard Then
-                        ' While the highest remaining card (Last) is at least lowCard it is a
+                    If suitCards.Last.Rank >= highestOut Then
+                        ' While the highest remaining card (Last) is at least highestOut it is a
                         ' winner: trump-suit winners, or any winner when no spades are out
                         ' elsewhere, are SureWin; otherwise another seat could ruff, so
                         ' PartnerMayHaveWinner.
-                        If uniqueSuit = ce.TrumpSuit Or numTrumpsNotHeld = 0 Then
+                        If thisSuit = ce.TrumpSuit Or numTrumpsNotHeld = 0 Then
                             suitCards.Last.Status = CardStatus.SureWinner
                         Else
                             suitCards.Last.Status = CardStatus.PartnerMayHaveWinner
@@ -387,11 +383,11 @@ Public Class Spades
 
                 ' now just set those suits where we have the ace as safe territory
                 If suitCards.Count > 0 Then
-                    ' For the top remaining card below lowCard, num is how many ranks it sits
+                    ' For the top remaining card below highestOut, num is how many ranks it sits
                     ' below the outstanding card; if more cards are held in the suit than that
                     ' gap, it is marked Winner. Example: gap 2 with three cards left marks Winner;
                     ' gap 3 with three cards does not.
-                    num = CShort(lowCard - suitCards.Last.Rank)
+                    num = highestOut - suitCards.Last.Rank
                     If suitCards.Count > num Then
                         suitCards.Last.Status = CardStatus.Winner
                     End If
@@ -422,11 +418,11 @@ Public Class Spades
     Private Function HaveWinner(ByVal suit As Suit) As Boolean
 
         ' --- is the highest card we have in the suit enough to win
-        For Each xCard In ce.ThisHand
-            ' Uses the xCard field as loop variable so the caller can read the card found; the
-            ' plain Winner mark set for length does not count here.
-            If xCard.Suit = suit Then
-                If xCard.Status = CardStatus.PartnerMayHaveWinner Or xCard.Status = CardStatus.SureWinner Then
+        For Each winningCard In ce.ThisHand
+            ' Uses the winningCard field as loop variable so the caller can read the card found;
+            ' the plain Winner mark set for length does not count here.
+            If winningCard.Suit = suit Then
+                If winningCard.Status = CardStatus.PartnerMayHaveWinner Or winningCard.Status = CardStatus.SureWinner Then
                     Return True
                 End If
             End If
@@ -482,24 +478,24 @@ Public Class Spades
     Private Function TricksToWin(Optional ByVal playNo As Short = 0) As Short
 
         ' --- calculate tricks still needed to be won
-        Dim player As Short
-        Dim playerBid, partnerBid, won, need As Short
+        Dim partner As Short
+        Dim playerBid, won, need As Short
 
         ' --- 0 means current player
         If playNo = 0 Then playNo = ce.PlayerUp
 
         ' --- bid
-        player = ce.Player(playNo).Partner
+        partner = ce.Player(playNo).Partner
         ' Team target is this player's bid plus the partner's bid, and subtracting the tricks both
         ' have won gives what is still needed; negative means overtricks. Example: bids 3 and 4
         ' with 8 won returns -1.
-        playerBid = CShort(ce.Player(playNo).LastBid()) + CShort(ce.Player(player).LastBid())
+        playerBid = CShort(ce.Player(playNo).LastBid()) + CShort(ce.Player(partner).LastBid())
 
         ' --- won
-        won = CShort(ce.Player(playNo).TricksWon + ce.Player(player).TricksWon)
+        won = ce.Player(playNo).TricksWon + ce.Player(partner).TricksWon
 
         ' --- need
-        need = CShort(playerBid - won)
+        need = playerBid - won
         Return need
 
     End Function
@@ -509,24 +505,24 @@ Public Class Spades
 
         ' --- return suit if have a singleton
 
-        xSuit = ce.HaveSingleton(Nothing)
-        Return xSuit
+        singletonSuit = ce.HaveSingleton(Nothing)
+        Return singletonSuit
     End Function
 
 
     Private Function SureWinners() As Short
 
         ' --- how many sure winners are in hand
-        Dim Tt As Short
+        Dim count As Short
 
-        Tt = 0
+        count = 0
         ' Counts only SureWin marks among the cards the engine currently allows.
         For Each card As PlayingCard In ce.ValidCards
             If card.Status = CardStatus.SureWinner Then
-                Tt += 1
+                count += 1
             End If
         Next
-        SureWinners = Tt
+        SureWinners = count
     End Function
 
 
@@ -614,7 +610,7 @@ Public Class Spades
     Private Function DiscardLowest() As PlayingCard
 
         ' --- discard absolute lowest card not a trump
-        Dim xCards As CardCollection
+        Dim suitCards As CardCollection
         Dim suit As Suit
 
         ' --- if have to follow suit, play the first valid card
@@ -629,9 +625,9 @@ Public Class Spades
         ' none exist does it fall back to ValidCards(0).
         For suit = 1 To 4
             If suit <> ce.LeadSuit And suit <> ce.TrumpSuit Then
-                xCards = ce.GetCardsInSuit(suit, ce.ValidCards, False)
-                If xCards.Count > 0 Then
-                    card = xCards.Item(0)
+                suitCards = ce.GetCardsInSuit(suit, ce.ValidCards, False)
+                If suitCards.Count > 0 Then
+                    card = suitCards.Item(0)
                     ' --- but not winner
                     If Not ce.IsWinner(card) Then Return card
                 End If
@@ -667,7 +663,7 @@ Public Class Spades
         ' Looks at every seat other than the one to play; if any of their teams has exactly
         ' reached its bid, the lowest card is played, otherwise Nothing is returned so the caller
         ' moves on.
-        For i = 1 To CType(ce.NumberPlayers, Short)
+        For i = 1 To ce.NumberPlayers
             If i <> ce.PlayerUp Then
                 tricksNeeded = TricksToWin(i)
                 If tricksNeeded = 0 Then
@@ -686,11 +682,10 @@ Public Class Spades
 
     Private Function Matches(ByVal val As String, ByVal pattern As String) As Boolean
 
-        Dim maxItem As Short
         Dim num As Short
         ' val may list several alternatives separated by commas; the result is True if any of them
         ' appears anywhere in pattern.
-        Dim valList() As String = val.Split(New Char() {","c})
+        Dim valList() As String = val.Split(COMMA)
 
         For num = 0 To CType(valList.GetUpperBound(0), Short)
             If pattern.IndexOf(valList(num)) >= 0 Then
@@ -742,7 +737,7 @@ Public Class Spades
             ' --- do we have a singleton
             If HaveSingleton() And ce.NumberInSuit(ce.TrumpSuit, Nothing) > 0 Then
                 Comment = "Lead singleton to trump later"
-                ThisCard = LowCard(xSuit)
+                ThisCard = LowCard(singletonSuit)
                 If Not (ThisCard Is Nothing) Then
                     Exit Sub
                 End If
@@ -837,11 +832,11 @@ Public Class Spades
             ' --- play an established winner
             For suit = 1 To 4
                 If suit <> ce.TrumpSuit Then
-                    ' HaveWinner leaves the card in xCard; it is cashed if no spades are out or
-                    ' StillOut reports at least two cards of the suit.
+                    ' HaveWinner leaves the card in winningCard; it is cashed if no spades are out
+                    ' or StillOut reports at least two cards of the suit.
                     If HaveWinner(suit) And ((ce.StillOut(ce.TrumpSuit, Nothing) = 0) Or ce.StillOut(suit, Nothing) >= 2) Then
                         Comment = "Play winner if trumps out or more than 2 cards in suit left"
-                        ThisCard = xCard
+                        ThisCard = winningCard
                         If Not (ThisCard Is Nothing) Then
                             Exit Sub
                         End If
@@ -1002,10 +997,10 @@ Public Class Spades
 
             ' --- play a winning card 
             ' --- which could prove to be the master card
-            If HaveWinner(ce.LeadSuit) AndAlso WinnerInTrick(xCard) Then
-                ' HaveWinner set xCard to a winner in the lead suit, and AndAlso ensures
+            If HaveWinner(ce.LeadSuit) AndAlso WinnerInTrick(winningCard) Then
+                ' HaveWinner set winningCard to a winner in the lead suit, and AndAlso ensures
                 ' WinnerInTrick only sees it when one was found.
-                ThisCard = xCard
+                ThisCard = winningCard
                 If Not (ThisCard Is Nothing) Then
                     Exit Sub
                 End If
