@@ -17,8 +17,8 @@ Public Class CardDeck
     ''' <summary>
     ''' Both arrays are used from index 1 to maxThisGame, and index 0 is never filled.
     ''' </summary>
-    Private sortedCards(52) As PlayingCard
-    Private shuffledCards(52) As PlayingCard
+    Private sortedCards(MAXCARDS) As PlayingCard
+    Private shuffledCards(MAXCARDS) As PlayingCard
     ''' <summary>
     ''' Count of cards already dealt, so the next card dealt is at currCardNo + 1.
     ''' </summary>
@@ -85,33 +85,30 @@ Public Class CardDeck
 
         k = 0
         For suitNo As Short = 1 To 4
-            texts = Split(CStr(allcards(suitNo)), ",")
+            texts = Split(CStr(allcards(suitNo)), COMMA)
             y = CShort(UBound(texts))
             For x = 0 To y
-                Select Case texts(x)
-                    Case Else
-                        If IsNumeric(texts(x)) Then
-                            ' Numeric faces map to one less than their value, so "2" becomes 1 and
-                            ' "10" becomes 9.
-                            card = CShort(CShort(texts(x)) - 1)
-                        Else
-                            Select Case texts(x)
-                                Case "A"
-                                    card = 13
-                                Case "K"
-                                    card = 12
-                                Case "Q"
-                                    card = 11
-                                Case Else
-                                    ' Any other non-numeric text, such as "J", becomes 10.
-                                    card = 10
-                            End Select
-                        End If
-                End Select
+                If IsNumeric(texts(x)) Then
+                    ' Numeric faces map to one less than their value, so "2" becomes 1 and
+                    ' "10" becomes 9.
+                    card = CShort(CShort(texts(x)) - 1)
+                Else
+                    Select Case texts(x)
+                        Case "A"
+                            card = 13
+                        Case "K"
+                            card = 12
+                        Case "Q"
+                            card = 11
+                        Case Else
+                            ' Any other non-numeric text, such as "J", becomes 10.
+                            card = 10
+                    End Select
+                End If
                 ' Shifts the face into its suit's block of 13, so "K" in the third list gives 12 +
                 ' 26 = 38.
-                card = CShort(card + ((suitNo - 1) * 13))
-                k = CShort(k + 1)
+                card += (suitNo - 1) * 13
+                k += 1
                 sortedCards(k) = New PlayingCard(card)
             Next
         Next
@@ -131,7 +128,7 @@ Public Class CardDeck
         ' The last character is the suit letter and the rest is the face, so "10H" splits into
         ' "10" and "H" and yields 9 + 26 = 35.
         Dim strSuitLetter As String = UCase(Right(CardName, 1))
-        face = UCase(Left(CardName, CInt(Len(CardName) - 1)))
+        face = UCase(Left(CardName, Len(CardName) - 1))
         If IsNumeric(face) Then
             i = CShort(CShort(face) - 1)
         Else
@@ -207,7 +204,7 @@ Public Class CardDeck
     Public Function GetNextCard() As PlayingCard
         ' The pointer is advanced before the bounds check, so every call moves it, including calls
         ' past the end.
-        currCardNo = CShort(currCardNo + 1)
+        currCardNo += 1
         If currCardNo > maxThisGame Then
             Return Nothing
         Else
@@ -233,20 +230,18 @@ Public Class CardDeck
         If shuffledCards(1) Is Nothing Then Return ""
         GetShuffledDeck = shuffledCards(1).Name
         For x = 2 To maxThisGame
-            GetShuffledDeck = GetShuffledDeck & "," & shuffledCards(x).Name
+            GetShuffledDeck = GetShuffledDeck & COMMA & shuffledCards(x).Name
         Next
     End Function
 
     Public Sub SetShuffledDeck(ByVal list As String)
-        Dim liststring As String
         Dim listarray() As String
         Dim i As Short
 
-        liststring = list
         ' Each name is resolved through GetCard(String), so the names must match cards from the
         ' current DefineCards call. The list fills slots from 1 and does not change the card
         ' count.
-        listarray = liststring.Split(New Char() {","c})
+        listarray = list.Split(COMMA)
         For i = 0 To CShort(listarray.GetUpperBound(0))
             shuffledCards(i + 1) = GetCard(listarray(i))
         Next i

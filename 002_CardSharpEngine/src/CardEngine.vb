@@ -85,7 +85,7 @@ Public Class CardEngine
     ''' Indexed by player number and suit value, with 1..4 used in both dimensions; EndOfTrick sets
     ''' an entry when a player does not follow the led suit, InitHand clears it and IsVoid reads it.
     ''' </summary>
-    Private VoidInSuit(4, 4) As Boolean   'Specifies which player is void in which suit
+    Private VoidInSuit(MAXPLAYERS, 4) As Boolean   'Specifies which player is void in which suit
     ''' <summary>
     ''' When True, PlayTrick plays a human's only legal card at once instead of stopping for a
     ''' click.
@@ -104,7 +104,7 @@ Public Class CardEngine
     ''' Player slots 1..numPlayers are used and slot 0 stays empty, so the five-element array holds
     ''' at most four players.
     ''' </summary>
-    Private pPlayer(4) As CardPlayer
+    Private pPlayer(MAXPLAYERS) As CardPlayer
     Private pTrumpSuit As Suit
     Private pLeadSuit As Suit
     ''' <summary>
@@ -511,7 +511,7 @@ Public Class CardEngine
         ' won, history entry and trick count. It then redraws all hands and re-enters the
         ' PlayTrick node with the lead player up.
         Dim trickCard As PlayingCard
-        Dim i, cnt As Short
+        Dim i As Short
         Dim phaseNode As XmlElement
         Dim thisTrick As Trick
 
@@ -697,23 +697,19 @@ Public Class CardEngine
     Public Function InitializeNewCardGame(ByVal NameOfGame As String) As Boolean
         Dim prefDoc As New XmlDocument        'this is where our XML definitons reside
         Dim playerNode As XmlElement
-        Dim cardNum As PlayingCard
+        Dim card As PlayingCard
         Dim prefpath As String = AppPath() & "\Prefs.xml"
         Dim cardlist As Microsoft.VisualBasic.Collection
         Dim cardarrays() As String      'list of cards in deck
-        Dim upperDiamonds As Short
+        Dim lastTrump As Short
         Dim x, icnt As Short
-        Dim tmp As String
         Dim gameFile As String
-        Dim s As String
         Dim thisSuit As Suit
-        Dim carr() As String
+        Dim trumpFaces() As String
         Dim cardsuit As String
         Dim gamePath As String
         Dim playerNodes As XmlNodeList
         Dim node As XmlNode
-        Dim XMLerror As String
-        Dim Ply As Short
         Dim Plyr As CardPlayer
         Dim gamenode As XmlElement
 
@@ -764,22 +760,22 @@ Public Class CardEngine
             For x = 0 To cardarrays.GetUpperBound(0)
                 ' The face from the list plus the suit letter form the card name that is looked up
                 ' in the deck.
-                cardNum = Deck.GetCard(cardarrays(x) & cardsuit)
-                cardNum.Rank = x + 1
-                cardNum.TrumpRank = cardNum.Rank
+                card = Deck.GetCard(cardarrays(x) & cardsuit)
+                card.Rank = x + 1
+                card.TrumpRank = card.Rank
             Next x
         Next thisSuit
 
         'Set specific trump rank definitions, if any (can be all, some, or none)
-        carr = GetNodeText(root, "RANK/TRUMPS").Split(COMMA)
-        upperDiamonds = CShort(carr.GetUpperBound(0))
+        trumpFaces = GetNodeText(root, "RANK/TRUMPS").Split(COMMA)
+        lastTrump = CShort(trumpFaces.GetUpperBound(0))
         ' Split gives one empty entry when there is no TRUMPS list, which is skipped.
-        If upperDiamonds >= 0 And carr(0) <> "" Then
+        If lastTrump >= 0 And trumpFaces(0) <> "" Then
             For thisSuit = Suit.Diamonds To Suit.Spades
                 cardsuit = Deck.GetSuitLetter(thisSuit)
-                For x = 0 To upperDiamonds
-                    cardNum = Deck.GetCard(carr(x) & cardsuit)
-                    cardNum.TrumpRank = x + 1        'System treats Ace as high card = 14
+                For x = 0 To lastTrump
+                    card = Deck.GetCard(trumpFaces(x) & cardsuit)
+                    card.TrumpRank = x + 1        'System treats Ace as high card = 14
                 Next x
             Next thisSuit
         End If
@@ -788,11 +784,9 @@ Public Class CardEngine
         'Set up number of cards to be played in the game
         CardsPerPlayer = CShort(GetNodeText(root, "DEAL/PERPLAYER"))
 
-        ' cardsuit is reused here to hold the follow rule text, for example "f,t,r", which is
-        ' split below.
-        cardsuit = GetNodeValue(root, "PLAY/FOLLOWCARD/@rule")
         pScoreURL = GetNodeValue(root, "PLAY/SCORES/@url")
-        followRules = cardsuit.Split(COMMA)
+        ' The follow rule text, for example "f,t,r", is split into its rule codes.
+        followRules = GetNodeValue(root, "PLAY/FOLLOWCARD/@rule").Split(COMMA)
 
         'Initialize all the players
         For icnt = 1 To numPlayers
@@ -956,9 +950,8 @@ Public Class CardEngine
         ' can re-run it. The action name is taken from pCurrNode, so a caller passing a node must
         ' already have positioned pCurrNode on it, as AbortHand and StartNewGame do.
         Dim actionname As String
-        Dim handle As Short
         Dim playno As Short
-        Dim playnobid, message As String
+        Dim message As String
         Dim wait As Boolean
         Dim msgPos As String
 
@@ -1173,12 +1166,10 @@ Public Class CardEngine
         ' with their status reset and nothing is dealt.
         Dim i As Short
         Dim dealtCard As PlayingCard
-        Dim dealerno As Short
+        Dim seat As Short
         Dim cardsdealt As Short
-        Dim extra As Boolean
+        Dim newDeal As Boolean
         Dim thecard As PlayingCard
-        Dim totcards As Short
-        Dim TheHand As CardCollection
 
 
         'In case we had an existing hand, don't want to re-deal
@@ -1196,10 +1187,10 @@ Public Class CardEngine
                 Exit Sub
             End If
         Else
-            ' The flag is inverted: extra="true" marks an additional deal in the same hand, so the
-            ' dealer stays where it is.
-            extra = Not GetBoolAttrib(node, "extra")
-            If extra Then
+            ' extra="true" marks an additional deal in the same hand, so the dealer stays where it
+            ' is.
+            newDeal = Not GetBoolAttrib(node, "extra")
+            If newDeal Then
                 pCurrentDealer += 1
                 If pCurrentDealer > numPlayers Then pCurrentDealer = 1
             End If
@@ -1213,29 +1204,29 @@ Public Class CardEngine
             Exit Sub
         End If
 
-        dealerno = pCurrentDealer
+        seat = pCurrentDealer
 
         'Deal the cards out, around the table
         For i = 1 To numPlayers * cardsdealt
-            dealerno += 1
-            If dealerno > numPlayers Then dealerno = 1
+            seat += 1
+            If seat > numPlayers Then seat = 1
             'spin down the stock
             dealtCard = Deck.GetNextCard()
             dealtCard.Status = CardStatus.Undefined
-            pPlayer(dealerno).CardsInHand.Add(dealtCard)
+            pPlayer(seat).CardsInHand.Add(dealtCard)
         Next
 
         ' The last card of the round always lands with the dealer; InitCardPlay with
         ' trumps="lastcard" takes its suit as trumps.
         pLastCard = dealtCard
         'Now sort all the player hands
-        For dealerno = 1 To numPlayers
-            SortCards(pPlayer(dealerno).CardsInHand)
+        For seat = 1 To numPlayers
+            SortCards(pPlayer(seat).CardsInHand)
             ' CardsDealt is rebuilt from the sorted hand, so a restart reproduces the hand exactly
             ' as it was before any card was played.
-            pPlayer(dealerno).CardsDealt.Clear()
-            For Each thecard In pPlayer(dealerno).CardsInHand
-                pPlayer(dealerno).CardsDealt.Add(thecard)
+            pPlayer(seat).CardsDealt.Clear()
+            For Each thecard In pPlayer(seat).CardsInHand
+                pPlayer(seat).CardsDealt.Add(thecard)
             Next thecard
         Next
 
@@ -1249,16 +1240,16 @@ Public Class CardEngine
     ''' Called at the start of the tricks
     ''' </remarks>
     Private Sub InitCardPlay(ByVal node As XmlElement)    'Set the trump suit
-        Dim myname, suitName As String
+        Dim trumpText, firstUp As String
         Dim i As Short
-        Dim suitBased As String
+        Dim trumps As String
 
 
         ' Accepted values are lastcard, none, bid and specific; anything else means no trumps.
-        suitBased = GetAttrib(node, "trumps")
+        trumps = GetAttrib(node, "trumps")
 
 
-        Select Case suitBased
+        Select Case trumps
             Case "lastcard" : pTrumpSuit = pLastCard.Suit
             Case "none" : pTrumpSuit = Suit.None
             Case "bid"
@@ -1283,25 +1274,25 @@ Public Class CardEngine
 
         'Set suit at status line
         If pDeclarer > 0 Then
-            myname = pFinalBid & " by " & pPlayer(pDeclarer).Id
+            trumpText = pFinalBid & " by " & pPlayer(pDeclarer).Id
         Else
             If pTrumpSuit Then
                 If pTrumpSuit = Suit.NoTrumps Then
-                    myname = "No trumps"
+                    trumpText = "No trumps"
                 Else
-                    myname = Deck.GetSuitName(pTrumpSuit) & " trumps"
+                    trumpText = Deck.GetSuitName(pTrumpSuit) & " trumps"
                 End If
             Else
-                myname = ""
+                trumpText = ""
             End If
         End If
-        UI.UpdateStatusLine(myname, 3)
+        UI.UpdateStatusLine(trumpText, 3)
 
         'get our player up
-        suitName = GetAttrib(node, "firstup")
+        firstUp = GetAttrib(node, "firstup")
         ' "left" means the next player number; with 4 players and dealer 4, dealerleft gives 5,
         ' which the wrap below turns into 1.
-        Select Case suitName
+        Select Case firstUp
             Case "dealer" : pLeadPlayer = pCurrentDealer
             Case "dealerleft" : pLeadPlayer = pCurrentDealer + 1
             Case "bidder" : pLeadPlayer = pDeclarer
@@ -1489,8 +1480,7 @@ Public Class CardEngine
         ' stops; CardClicked then sets pThisCard and re-runs this node, which resumes at the same
         ' player because pPlayerUp was not advanced. Computer cards come from DetermineCardToPlay.
         Dim crd As PlayingCard
-        Dim thecardcntr, cardno_valid_crds As Short, x As Short
-        Dim thecardcntr2 As Short
+        Dim cardno_valid_crds As Short, x As Short
         Dim crd_is_valid As Boolean
 
         If Not pPlayer(pPlayerUp).Human Then
@@ -1617,7 +1607,6 @@ Public Class CardEngine
         Dim trickCard As PlayingCard
         Dim playno, cardVal, bigval As Short
         Dim thistrick As New Trick
-        Dim i As Short
 
         'get the suit for the round - always the lead
         pLeadSuit = pPlayer(pLeadPlayer).CardThisTrick.Suit
@@ -1771,7 +1760,7 @@ Public Class CardEngine
                 Else
                     otherPlayerNo = 1
                 End If
-                message &= vbCrLf & "You win by " & CShort(pPlayer(pWinner).Score - pPlayer(otherPlayerNo).Score) & " points."
+                message &= vbCrLf & "You win by " & (pPlayer(pWinner).Score - pPlayer(otherPlayerNo).Score) & " points."
             End If
             UI.ShowText(message, False, "CENTER")
         End If
@@ -1791,7 +1780,7 @@ Public Class CardEngine
         ' when any total reaches it, and the winner attribute picks the highest or lowest total;
         ' with condition 500 and totals 510 and 430, highscore gives player 1. A non-numeric
         ' condition never produces a winner here.
-        Dim i, max, tmp As Short
+        Dim i, max, bestPlayer As Short
         Dim scorefound As Boolean
         Dim nodetext As String
 
@@ -1820,7 +1809,7 @@ Public Class CardEngine
                     max = 0
                     For i = 1 To numPlayers
                         If pPlayer(i).Score > max Then
-                            tmp = i
+                            bestPlayer = i
                             max = pPlayer(i).Score
                         End If
                     Next i
@@ -1828,14 +1817,14 @@ Public Class CardEngine
                     max = 32000        'this hacks the concept of infinity
                     For i = 1 To numPlayers
                         If pPlayer(i).Score < max Then
-                            tmp = i
+                            bestPlayer = i
                             max = pPlayer(i).Score
                         End If
                     Next i
                 Case Else
-                    tmp = 0          'no winner
+                    bestPlayer = 0          'no winner
             End Select
-            pWinner = tmp
+            pWinner = bestPlayer
             ' ExitLoop sends control past the loop that contains this node, typically on to
             ' EndOfGame.
             If pWinner Then WaitingFor = WaitFor.ExitLoop
@@ -1925,7 +1914,6 @@ Public Class CardEngine
     Private Sub AddCardsToHand(ByRef hand As CardCollection, ByVal cardlist As String)
         Dim cardsToAdd() As String
         Dim x As Short
-        Dim newCard As PlayingCard
 
         ' Empty entries are skipped, so "AS,,KH," adds two cards.
         cardsToAdd = cardlist.Split(COMMA)
@@ -2120,9 +2108,7 @@ Public Class CardEngine
         ' The static array remembers each player's spacing from before the reveal so hiding can
         ' restore it; SetPlayerPosition then recomputes the position from the table size, which
         ' also undoes the shifts applied on reveal.
-        Static ptroffset(4) As Short
-        Dim text As String
-        Dim playno2 As Short
+        Static savedOffset(MAXPLAYERS) As Short
 
         'Don't reveal if already revealed
         If reveal And pPlayer(PlayNo).ExposeCards Then Exit Sub
@@ -2132,17 +2118,16 @@ Public Class CardEngine
             '  If reveal, need to:
             '  Save the current position so okay to call resetScreen
             '  change the card position to all be left justified
-            ptroffset(PlayNo) = pPlayer(PlayNo).CardOffset
+            savedOffset(PlayNo) = pPlayer(PlayNo).CardOffset
             ' Revealed hands are spaced at least 14 pixels apart, with N moved 140 pixels left and
             ' E and W moved 50 pixels up to make room for the wider layout.
             If pPlayer(PlayNo).CardOffset < 14 Then
                 pPlayer(PlayNo).CardOffset = 14
             End If
-            text = pPlayer(PlayNo).Position
 
-            Select Case text
+            Select Case pPlayer(PlayNo).Position
                 Case "N"
-                    'Move left to start of cards   - ptroffset gives the original ptr offset between cards
+                    'Move left to start of cards   - savedOffset keeps the original offset between cards
                     pPlayer(PlayNo).CardPosX -= 140
                 Case "E", "W"
                     pPlayer(PlayNo).CardPosY -= 50
@@ -2150,7 +2135,7 @@ Public Class CardEngine
             End Select
         Else
             'restore to original position
-            pPlayer(PlayNo).CardOffset = ptroffset(PlayNo)
+            pPlayer(PlayNo).CardOffset = savedOffset(PlayNo)
             SetPlayerPosition(PlayNo)
         End If
         'And redisplay the player
@@ -2173,7 +2158,7 @@ Public Class CardEngine
         ' and sends it to ShowScore; otherwise it loads the page named by url from the game folder
         ' and either runs it as a script template or replaces $ placeholders. Without a node, the
         ' PLAY/SCORE node of the definition is used.
-        Dim i, maxPlayers, scorecnt As Short
+        Dim maxPlayers, scorecnt As Short
         Dim format As String
         Dim name As String
         Dim ScoreHand, ScoreTot, ScoreTricks As Short
@@ -2293,21 +2278,19 @@ Public Class CardEngine
         ' winner's cell is shaded. The rows replace {code} in TrickHistory.htm from the
         ' application folder, and the page is shown modally; without that template nothing is
         ' shown.
-        Dim template, str, cardpic As String
+        Dim template, rows, cardpic As String
         Dim thetrick As Trick
         Dim setclr As String
-        Dim playno, maxplayers As Short
+        Dim playno As Short
         Dim cardSuit As Suit
-        Dim cardNum As Short
         Dim cardval As String
 
         template = GL.GetFile(AppPath() & "\TrickHistory.htm")
         If template = "" Then Exit Sub
-        str = ""
+        rows = ""
         For Each thetrick In pTrickHistory
-            str = str & "<TR>"
-            maxplayers = numPlayers
-            For playno = 1 To maxplayers
+            rows = rows & "<TR>"
+            For playno = 1 To numPlayers
                 cardSuit = thetrick.Cards(playno).Suit
                 cardpic = cardSuit.ToString & "mall.gif"
                 cardval = thetrick.Cards(playno).Face
@@ -2316,11 +2299,11 @@ Public Class CardEngine
                 Else
                     setclr = " "
                 End If
-                str &= "<TD align='center'" & setclr & ">" & cardval & "<IMG src='Images\" & cardpic & "' width=13 height=13 border=0></TD>"
+                rows &= "<TD align='center'" & setclr & ">" & cardval & "<IMG src='Images\" & cardpic & "' width=13 height=13 border=0></TD>"
             Next
-            str &= "</TR>"
+            rows &= "</TR>"
         Next
-        template = template.Replace("{code}", str)
+        template = template.Replace("{code}", rows)
         If template.Length Then ShowTextInBrowser(template, True, "CENTER")
 
     End Sub
@@ -2475,12 +2458,11 @@ Public Class CardEngine
     ''' </remarks>
     Public Function GetValidCards(Optional ByVal hand As CardCollection = Nothing, Optional ByVal rank As Boolean = False) As CardCollection
         ' Also refreshes pLeadSuit from the lead player's table card as a side effect.
-        Dim handCard, ptr, crd As PlayingCard
-        Dim x, y, z, iend As Short, tmp As Short
-        Dim tcard, ccard As PlayingCard
+        Dim handCard, crd As PlayingCard
+        Dim x, y, z, iend As Short
         Dim validCds As New CardCollection
         Dim cardvalue As Short
-        Dim suitname As String
+        Dim rule As String
 
         If hand Is Nothing Then hand = pThisHand
 
@@ -2509,25 +2491,25 @@ Public Class CardEngine
             x = 0
             Do
                 For Each crd In hand
-                    suitname = followRules(x)
-                    If suitname = "f" Then
+                    rule = followRules(x)
+                    If rule = "f" Then
                         If crd.Suit = pLeadSuit Then validCds.Add(crd)
-                    ElseIf suitname = "t" Then
+                    ElseIf rule = "t" Then
                         If crd.Suit = pTrumpSuit Then validCds.Add(crd)
-                    ElseIf suitname = "T" Then
+                    ElseIf rule = "T" Then
                         If crd.Suit = pTrumpSuit Then
                             If CardBeats(crd, pCardsThisTrick) Then validCds.Add(crd)
                         End If
-                    ElseIf suitname = "o" Then
+                    ElseIf rule = "o" Then
                         If pLeadSuit = pTrumpSuit Then
                             If crd.Suit = pTrumpSuit Then
                                 'Over trump rule - need to over trump
                                 If CardBeats(crd, pCardsThisTrick) Then validCds.Add(crd)
                             End If
                         End If
-                    ElseIf suitname = "ft" Then
+                    ElseIf rule = "ft" Then
                         If crd.Suit = LeadSuit Or crd.Suit = pTrumpSuit Then validCds.Add(crd)
-                    ElseIf suitname = "r" Or suitname = "tr" Or suitname = "fr" Or suitname = "ftr" Then
+                    ElseIf rule = "r" Or rule = "tr" Or rule = "fr" Or rule = "ftr" Then
                         ' Rule 'r' or 'fr' includes 'any'
                         validCds.Add(crd)
                     End If
@@ -2846,7 +2828,7 @@ Public Class CardEngine
     Public Function HaveCards(ByVal list As String, Optional ByVal suit As Suit = Suit.None, Optional ByVal hand As CardCollection = Nothing) As Short
         Dim cards() As String
         Dim cnt As Short = 0
-        Dim ctr, x As Short
+        Dim ctr As Short
 
         If hand Is Nothing Then hand = pThisHand
         'convert string into a list
@@ -2877,7 +2859,7 @@ Public Class CardEngine
         ' higher value and drops those already played; if none remain that card is returned. Cards
         ' are assumed numbered in blocks of 13 per suit, so suit value 3 covers numbers 27 to 39.
         Dim deckCard, highcard As PlayingCard
-        Dim x, iend, tval, prev As Short
+        Dim x, tval, firstNo As Short
         Dim cards As New Collection
 
         If hand Is Nothing Then hand = pThisHand
@@ -2890,8 +2872,8 @@ Public Class CardEngine
 
         tval = GetCardVal(highcard)
         'start with all cards higher than this of that suit
-        prev = (suit - 1) * 13 + 1
-        For x = prev To prev + 12
+        firstNo = (suit - 1) * 13 + 1
+        For x = firstNo To firstNo + 12
             deckCard = Deck.GetCard(x)
             If GetCardVal(deckCard) > tval Then cards.Add(deckCard)
         Next x
@@ -2929,7 +2911,7 @@ Public Class CardEngine
         ' Mirror of HaveHigh: collects the suit's cards with a non-zero value below the hand's
         ' lowest card and returns that card only if all of them have been played.
         Dim deckCard, low As PlayingCard
-        Dim x, iend, lowval, tval, prev As Short
+        Dim x, lowval, tval, firstNo As Short
         Dim cards As New Collection
 
         'Get the lowest card, if it exists
@@ -2941,8 +2923,8 @@ Public Class CardEngine
 
         lowval = GetCardVal(low)
         'start with all cards lower than this of that suit
-        prev = (suit - 1) * 13 + 1
-        For x = prev To prev + 12
+        firstNo = (suit - 1) * 13 + 1
+        For x = firstNo To firstNo + 12
             deckCard = Deck.GetCard(x)
             tval = GetCardVal(deckCard)
             If tval And tval < lowval Then cards.Add(deckCard)
@@ -3041,15 +3023,15 @@ Public Class CardEngine
     Public Function IsWinner(ByVal thiscard As PlayingCard) As Boolean
         ' True when every card of the same suit with a higher value has already been played;
         ' thiscard must not be Nothing.
-        Dim highcard, othercard As PlayingCard
-        Dim x, iend, highval, tval, prev As Short
+        Dim othercard As PlayingCard
+        Dim x, highval, firstNo As Short
         Dim cards As New Collection
 
 
         highval = GetCardVal(thiscard)
         'start with all cards higher than this of that suit
-        prev = (thiscard.Suit - 1) * 13 + 1
-        For x = prev To prev + 12
+        firstNo = (thiscard.Suit - 1) * 13 + 1
+        For x = firstNo To firstNo + 12
             othercard = Deck.GetCard(x)
             If GetCardVal(othercard) > highval Then cards.Add(othercard)
         Next x

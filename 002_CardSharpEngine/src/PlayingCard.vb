@@ -143,22 +143,22 @@ Public Class PlayingCard
     End Function
 
     Public Function FullName() As String
-        Dim e As String
+        Dim faceName As String
         Select Case Me.pFace
             Case "J"
-                e = "Jack"
+                faceName = "Jack"
             Case "Q"
-                e = "Queen"
+                faceName = "Queen"
             Case "K"
-                e = "King"
+                faceName = "King"
             Case "A"
-                e = "Ace"
+                faceName = "Ace"
             Case Else
-                e = Me.pFace
+                faceName = Me.pFace
         End Select
 
         ' Gives names such as "Queen of Spades" or "10 of Hearts".
-        Return e & " of " & Me.pSuit.ToString()
+        Return faceName & " of " & Me.pSuit.ToString()
     End Function
 
 

@@ -209,8 +209,7 @@ Public MustInherit Class BaseSpecificGame
         For i As Short = ce.TrickCnt - 1 To 1 Step -1
             trk = ce.TrickHistory(i)
             If trk.LeadPlayer = player Then
-                ' Goes through CInt to turn the card's suit value into the nested Suit.
-                LastSuitLed = CType(CInt(trk.Cards(player).Suit), Suit)
+                LastSuitLed = CType(trk.Cards(player).Suit, Suit)
                 Exit For
             End If
         Next
