@@ -9,8 +9,6 @@ Imports CardSharpEngine
 Public Class Klaberjass
     Inherits BaseSpecificGame
 
-    Const COMMA As Char = ","
-
     ''' <summary>
     ''' Suit of the card held in ce.LastCard when bidding begins. It is read on the first GetBid or
     ''' GetFinalBid call of a hand and cleared by InitNewHand, so 0 means it has not been read yet.
@@ -169,17 +167,17 @@ Public Class Klaberjass
     ''' Suit.ToString text, so a choice's value must match the enum name exactly.
     ''' </summary>
     Public Overrides Sub ValidBids(ByVal bidnode As System.Xml.XmlElement)
-        Dim firstbid As String, ok As Boolean, choice As System.Xml.XmlElement, x As String
+        Dim firstbid As String, ok As Boolean, choice As System.Xml.XmlElement, value As String
 
         firstbid = ce.LastCard.Suit.ToString
         For Each choice In bidnode.ChildNodes
-            x = choice.GetAttribute("value")
-            If x = "PASS" Then
+            value = choice.GetAttribute("value")
+            If value = "PASS" Then
                 ok = (ce.BidHistory.Count < 7)
             ElseIf ce.BidHistory.Count < 4 Then
-                ok = (x = firstbid)
+                ok = (value = firstbid)
             Else
-                ok = (x <> firstbid)
+                ok = (value <> firstbid)
             End If
 
             choice.SetAttribute("enabled", ok.ToString)
@@ -375,16 +373,16 @@ Public Class Klaberjass
 
         Dim c As PlayingCard
         Dim myCards As CardCollection
-        Dim p, trumpsout As Short, partnerwinning As Boolean
+        Dim partner, trumpsout As Short, partnerwinning As Boolean
 
         myCards = ce.ValidCards
 
-        p = ce.Player(ce.PlayerUp).Partner
+        partner = ce.Player(ce.PlayerUp).Partner
         partnerwinning = False
         ' The partner check needs at least two cards on the table. Partner is winning when their
         ' card beats the whole trick so far.
         If ce.CardsThisTrick.Count > 1 Then
-            If ce.CardBeats(ce.Player(p).CardThisTrick, ce.CardsThisTrick) Then
+            If ce.CardBeats(ce.Player(partner).CardThisTrick, ce.CardsThisTrick) Then
                 ' partner is winning trick
                 partnerwinning = True
             End If
@@ -422,7 +420,7 @@ Public Class Klaberjass
                 ' When partner is winning, the low card goes on. The exception is when that card
                 ' is the trump nine and partner played the trump jack, in which case the top valid
                 ' card is played instead.
-                If c Is Menel And ce.Player(p).CardThisTrick Is Jass Then c = myCards.Item(0)
+                If c Is Menel And ce.Player(partner).CardThisTrick Is Jass Then c = myCards.Item(0)
             Else
                 ' no need to trump, win the trick, if i am last player
                 ' put on high card to try and win
@@ -547,16 +545,16 @@ Public Class Klaberjass
     ''' and everything else 0.
     ''' </summary>
     Private Function GetCardPoints(ByVal card As PlayingCard, ByVal trumps As Short) As Short
-        Dim s As Short, firstchar As String
+        Dim suit As Short, firstchar As String
 
-        s = card.Suit
+        suit = card.Suit
         firstchar = Strings.Left(card.Name, 1)
         If firstchar = "A" Then
             Return 11
         ElseIf firstchar = "1" Then
             Return 10
         ElseIf firstchar = "J" Then
-            If s = trumps Then
+            If suit = trumps Then
                 Return 20
             Else
                 Return 2
@@ -566,7 +564,7 @@ Public Class Klaberjass
         ElseIf firstchar = "K" Then
             Return 4
         ElseIf firstchar = "9" Then
-            If s = trumps Then
+            If suit = trumps Then
                 Return 14
             Else
                 Return 0
@@ -602,57 +600,57 @@ Public Class Klaberjass
     End Function
 
     ''' <summary>
-    ''' For each player, reads the 8 hand Numbers into others(1..8) and appends a 0 so the last run
+    ''' For each player, reads the 8 hand Numbers into numbers(1..8) and appends a 0 so the last run
     ''' is closed. Runs are found only between neighbouring entries of the same suit. A run of 4 or
-    ''' more sets cards(pl) to a fifty value. A run of 3 sets bests(pl), and a second such run is
-    ''' stored negated to mark it.
+    ''' more sets fifties(pl) to a fifty value. A run of 3 sets twenties(pl), and a second such run
+    ''' is stored negated to mark it.
     ''' </summary>
     Private Sub CheckCardSequences()
         ' padding to keep 1 rel indexing
-        Dim cards(4), bestcard As Short, bestcardval, cardno, lastcardno, others() As Short
-        Dim newseq, bests(4), best As Short
+        Dim fifties(4), bestValue, cardno, lastcardno, numbers() As Short
+        Dim runLength, twenties(4), bestSeat As Short
         Dim i, val As Short
         Dim pl As Short, tot As Short
 
-        ReDim others(9)
+        ReDim numbers(9)
         For pl = 1 To ce.NumberPlayers
 
-            newseq = 1
+            runLength = 1
             lastcardno = 0
-            cards(pl) = 0
-            bests(pl) = 0
+            fifties(pl) = 0
+            twenties(pl) = 0
 
             For i = 1 To 8
-                others(i) = ce.Player(pl).CardsInHand.Item(i - 1).Number
+                numbers(i) = ce.Player(pl).CardsInHand.Item(i - 1).Number
             Next i
-            others(9) = 0
+            numbers(9) = 0
 
 
             For i = 1 To 9
-                cardno = others(i)
+                cardno = numbers(i)
                 ' The first card has no previous card to extend, so comparison starts with the
                 ' second card.
                 If lastcardno <> 0 Then
                     If cardno = lastcardno + 1 And ce.GetSuit(cardno) = ce.GetSuit(lastcardno) Then
-                        newseq += 1
+                        runLength += 1
                     Else
-                        If newseq >= 4 Then
-                            cards(pl) = GetSeqVal(lastcardno)
+                        If runLength >= 4 Then
+                            fifties(pl) = GetSeqVal(lastcardno)
                             ce.UIProxy.Speak(pl, "Got a fifty", True)
-                        ElseIf newseq = 3 Then
-                            If bests(pl) = 0 Then
-                                bests(pl) = GetSeqVal(lastcardno)
+                        ElseIf runLength = 3 Then
+                            If twenties(pl) = 0 Then
+                                twenties(pl) = GetSeqVal(lastcardno)
                                 ce.UIProxy.Speak(pl, "Got a twenty", True)
                             Else
                                 val = GetSeqVal(lastcardno)
-                                If val > bests(pl) Then
-                                    bests(pl) = val
+                                If val > twenties(pl) Then
+                                    twenties(pl) = val
                                 End If
-                                bests(pl) = -bests(pl)
+                                twenties(pl) = -twenties(pl)
                                 ce.UIProxy.Speak(pl, "Got a second twenty", True)
                             End If
                         End If
-                        newseq = 1
+                        runLength = 1
                     End If
                 End If
                 lastcardno = cardno
@@ -662,23 +660,23 @@ Public Class Klaberjass
 
         ' The highest fifty value picks the scoring seat. Only when no one has a fifty are
         ' twenties compared, by absolute value.
-        best = 0
-        bestcardval = 0
+        bestSeat = 0
+        bestValue = 0
         For pl = 1 To 4
-            If cards(pl) <> 0 Then
-                If cards(pl) > bestcardval Then
-                    best = pl
-                    bestcardval = cards(pl)
+            If fifties(pl) <> 0 Then
+                If fifties(pl) > bestValue Then
+                    bestSeat = pl
+                    bestValue = fifties(pl)
                 End If
             End If
         Next
 
-        If best = 0 Then
+        If bestSeat = 0 Then
             For pl = 1 To 4
-                If bests(pl) <> 0 Then
-                    If Math.Abs(bests(pl)) > bestcardval Then
-                        best = pl
-                        bestcardval = Math.Abs(bests(pl))
+                If twenties(pl) <> 0 Then
+                    If Math.Abs(twenties(pl)) > bestValue Then
+                        bestSeat = pl
+                        bestValue = Math.Abs(twenties(pl))
                     End If
                 End If
             Next
@@ -687,21 +685,21 @@ Public Class Klaberjass
         ' That seat and its partner add 50 per fifty and 20 per twenty, with another 20 when the
         ' value is negative. The total replaces the seat's ScoreThisHand, and the engine then
         ' waits for a keypress.
-        If best = 0 Then Exit Sub
+        If bestSeat = 0 Then Exit Sub
         tot = 0
-        If cards(best) <> 0 Then tot += 50
-        If bests(best) <> 0 Then
+        If fifties(bestSeat) <> 0 Then tot += 50
+        If twenties(bestSeat) <> 0 Then
             tot += 20
-            If bests(best) < 0 Then tot += 20
+            If twenties(bestSeat) < 0 Then tot += 20
         End If
-        pl = ce.Player(best).Partner
-        If cards(pl) <> 0 Then tot += 50
-        If bests(pl) <> 0 Then
+        pl = ce.Player(bestSeat).Partner
+        If fifties(pl) <> 0 Then tot += 50
+        If twenties(pl) <> 0 Then
             tot += 20
-            If bests(pl) < 0 Then tot += 20
+            If twenties(pl) < 0 Then tot += 20
         End If
-        ce.Player(best).ScoreThisHand = tot
-        ce.UIProxy.ShowText(ce.Player(best).Id & " and " & ce.Player(pl).Id & " score " & tot & " bonus points", True, "center")
+        ce.Player(bestSeat).ScoreThisHand = tot
+        ce.UIProxy.ShowText(ce.Player(bestSeat).Id & " and " & ce.Player(pl).Id & " score " & tot & " bonus points", True, "center")
         ce.WaitingFor = CardEngine.WaitFor.Keypress
 
     End Sub
@@ -718,10 +716,10 @@ Public Class Klaberjass
         If ce.GetSuit(cardno) = ce.TrumpSuit Then
             x = x + 0.5
         End If
-        Dim b4to1 As Short = ce.CurrentDealer
-        If b4to1 < 0 Then b4to1 += 4
+        Dim dealer As Short = ce.CurrentDealer
+        If dealer < 0 Then dealer += 4
 
-        Return CType(x + (b4to1 / 10), Short)
+        Return CType(x + (dealer / 10), Short)
 
     End Function
 
