@@ -165,7 +165,6 @@ Public Class GenerateCode
         ' Process a Rule node of bidding logic
 
         Dim bid As String
-        Dim SetBidStr As String
         Dim shortbid As String
         Dim suit As String
         Dim condition As String
@@ -248,7 +247,6 @@ Public Class GenerateCode
 
         ' Process a Rule node of Card Play logic
 
-        Dim card As String
         Dim suit As String
         Dim condition As String
         Dim comment As String

@@ -746,16 +746,16 @@ Partial Public Class MainForm
 
         ' Spaces are dropped for file and type names, e.g. "Five Hundred" opens Games\Five
         ' Hundred\FiveHundred.dll and creates FiveHundred.FiveHundred.
-        Dim gn As String = gameId.Replace(" ", "")
-        Dim dllPath As String = appPath & "\Games\" & gameId & "\" & gn & ".dll"
+        Dim gameName As String = gameId.Replace(" ", "")
+        Dim dllPath As String = appPath & "\Games\" & gameId & "\" & gameName & ".dll"
 
         If Not IO.File.Exists(dllPath) Then
             ' Fallback for running from the source tree: the game's bin folder under the engine
             ' project beside the program folder.
-            dllPath = appPath & "\..\CardSharpEngine\" & gameId & "\bin\" & gn & ".dll"
+            dllPath = appPath & "\..\CardSharpEngine\" & gameId & "\bin\" & gameName & ".dll"
         End If
 
-        SpecificGame = Me.DynamicInstantiate(dllPath, gn, gn)
+        SpecificGame = Me.DynamicInstantiate(dllPath, gameName, gameName)
         If SpecificGame Is Nothing Then
             ' DynamicInstantiate returns Nothing on any load failure, so this message covers a
             ' missing file, missing type and failed creation.
@@ -1084,7 +1084,7 @@ Partial Public Class MainForm
             End If
 
             ' name
-            myName = XMLFunctions.GetNodeText(CType(xml.DocumentElement, XmlElement), "Name")
+            myName = XMLFunctions.GetNodeText(xml.DocumentElement, "Name")
             If myName = "" Then
                 ' Default name is the Windows user name up to its first space, e.g. "A B" becomes
                 ' "A".
@@ -1142,7 +1142,7 @@ Partial Public Class MainForm
             End If
 
             ' current game
-            Dim gameId As String = XMLFunctions.GetNodeText(CType(xml.DocumentElement, XmlElement), "CurrentGameId")
+            Dim gameId As String = XMLFunctions.GetNodeText(xml.DocumentElement, "CurrentGameId")
             If gameId.Length Then
                 ' The last game is opened but not started.
                 OpenNewCardGame(gameId, False)
@@ -1256,11 +1256,11 @@ Partial Public Class MainForm
         c.CreateCards(appPath & "\Images\Cards\StandardDeck.xml")
         Dim ix As Short
         For ix = 1 To 52
-            bmCards(ix) = New Bitmap(CType(c.bmCards(ix), Bitmap))
+            bmCards(ix) = New Bitmap(c.bmCards(ix))
         Next
         ReDim bmBack(c.numBacks - 1)
         For ix = 0 To c.numBacks - 1
-            bmBack(ix) = New Bitmap(CType(c.bmBack(ix), Bitmap))
+            bmBack(ix) = New Bitmap(c.bmBack(ix))
         Next
         ' selectedBack is still 0 here; LoadPreferences sets the saved back afterwards.
         bmCards(0) = bmBack(selectedBack)

@@ -46,10 +46,10 @@ Public Class MakeCardDeck
     Sub CreateCards(ByVal defnFile As String)
         Dim path As String = System.IO.Path.GetDirectoryName(defnFile.Replace("\", "/"))
         ' open xml defintion file
-        Dim app As New XmlDocument
+        Dim doc As New XmlDocument
         Try
-            app.Load(defnFile)
-            Dim root = app.DocumentElement
+            doc.Load(defnFile)
+            Dim root = doc.DocumentElement
             Dim node As XmlElement
 
             node = root.SelectSingleNode("General")
@@ -66,14 +66,14 @@ Public Class MakeCardDeck
 
             ' make numBacks backs from data in xml file
             Dim style As FontStyle = FontStyle.Regular
-            Dim pen As New SolidBrush(Color.Black)
+            Dim brush As New SolidBrush(Color.Black)
 
             ' faceoffset is where the face text is drawn on cards that have no sprite rectangle
             ' for their suit.
             pos = GetPointAttrib(node, "faceoffset")
-            Dim rpt As New Point(pos.X, pos.Y)
+            Dim facePos As New Point(pos.X, pos.Y)
 
-            Dim rCol As Color = XMLFunctions.ConvertToColor( _
+            Dim redColor As Color = XMLFunctions.ConvertToColor( _
             node.GetAttribute("redcolor"))
 
             'get the font
@@ -123,9 +123,9 @@ Public Class MakeCardDeck
             For suit = 1 To 4
                 ' set the suit colour
                 If suit = CardSharpEngine.Suit.Clubs Or suit = CardSharpEngine.Suit.Spades Then
-                    pen.Color = Color.Black
+                    brush.Color = Color.Black
                 Else
-                    pen.Color = rCol
+                    brush.Color = redColor
                 End If
 
                 ' now move through each node in the Cards collection, using
@@ -165,12 +165,12 @@ Public Class MakeCardDeck
                     ' drawn in the suit colour.
                     If node.HasAttribute(CType(suit, Suit).ToString.ToLower) Then
                         ' made by an Image rectangle
-                        Dim tmp As Rectangle = XMLFunctions.GetRectAttrib( _
+                        Dim spriteRect As Rectangle = XMLFunctions.GetRectAttrib( _
                             node, CType(suit, Suit).ToString.ToLower)
-                        g.DrawImage(bmStart, 2, 4, tmp, GraphicsUnit.Pixel)
+                        g.DrawImage(bmStart, 2, 4, spriteRect, GraphicsUnit.Pixel)
                     Else
                         ' no image - so make the card face with GDI
-                        g.DrawString(face, cfont, pen, rpt.X, rpt.Y)
+                        g.DrawString(face, cfont, brush, facePos.X, facePos.Y)
                     End If
 
                     ' put the pip in big corner
@@ -213,9 +213,9 @@ Public Class MakeCardDeck
                     ' through its own enumerator. An attribute there named by the lower-case face,
                     ' e.g. 10, gives a sprite drawn at (15,14).
                     If node.HasAttribute(face.ToLower) Then
-                        Dim tmp As Rectangle = XMLFunctions.GetRectAttrib( _
+                        Dim spriteRect As Rectangle = XMLFunctions.GetRectAttrib( _
                             node, face.ToLower)
-                        g.DrawImage(bmStart, 15, 14, tmp, GraphicsUnit.Pixel)
+                        g.DrawImage(bmStart, 15, 14, spriteRect, GraphicsUnit.Pixel)
                     End If
 
                     ' now draw the a rectangle to indicate the edge of the card

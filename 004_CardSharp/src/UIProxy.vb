@@ -142,23 +142,23 @@ Public Class UIProxy
     ''' </summary>
     Sub MoveCardTo(ByVal card As PlayingCard, ByVal xPos As Short, ByVal yPos As Short, Optional ByVal toCard As PlayingCard = Nothing, Optional ByVal pause As Boolean = False) Implements IUserInterfaceProxy.MoveCardTo
         Dim img As PictureBox = CType(card.UIObj, PictureBox)
-        Dim step1 As Short
+        Dim steps As Short
         If toCard IsNot Nothing Then
             ' A target card overrides xPos and yPos with its own picture box position.
             xPos = CShort(toCard.UIObj.Left)
             yPos = CShort(toCard.UIObj.Top)
         End If
         If Form.CardPlaySpeed <= 0 Then
-            step1 = 5
+            steps = 5
         Else
-            step1 = 3
+            steps = 3
         End If
         Dim i As Short
         Dim xInc As Short = CShort( _
-            Int((xPos - img.Left) / step1))
+            Int((xPos - img.Left) / steps))
         Dim yInc As Short = CShort( _
-            Int((yPos - img.Top) / step1))
-        For i = 1 To step1
+            Int((yPos - img.Top) / steps))
+        For i = 1 To steps
             With img
                 .Location = New Point(.Left + xInc, .Top + yInc)
             End With
@@ -250,13 +250,13 @@ Public Class UIProxy
             ' this is a kluge ! to ensure player 1 has right name displayed
             CE.Player(playNo).Id = Form.myName
         End If
-        Dim spk As String = CE.Player(playNo).Avatar
+        Dim avatar As String = CE.Player(playNo).Avatar
         Dim lbl As Label
         Dim pic As PictureBox
         If CE.Player(playNo).UIObj Is Nothing Then
             pic = Form.CreatePlayerImg()
             Dim ch As New Character(pic)
-            ch.Load(Form.appPath & "\Chars\" & spk & ".xml")
+            ch.Load(Form.appPath & "\Chars\" & avatar & ".xml")
             CE.Player(playNo).UIObj = ch
             ch.Visible = Form.ShowPlayerImages
         Else
@@ -294,9 +294,9 @@ Public Class UIProxy
     ''' the total.
     ''' </summary>
     Sub ShowScore(ByVal PlayNo As Short, ByVal data As String) Implements IUserInterfaceProxy.ShowScore
-        Dim i As String() = data.Split(COMMA)
-        Form.scoreThisHand(PlayNo).Text = i(0)
-        Form.scoreTotal(PlayNo).Text = i(1)
+        Dim scores As String() = data.Split(COMMA)
+        Form.scoreThisHand(PlayNo).Text = scores(0)
+        Form.scoreTotal(PlayNo).Text = scores(1)
     End Sub
     Sub ShowText(ByVal txt As String, ByVal modal As Boolean, ByVal pos As String) Implements IUserInterfaceProxy.ShowText
         Form.ShowBrowserText(txt, pos)
@@ -328,7 +328,6 @@ Public Class UIProxy
             .BringToFront()
             .Visible = True
         End With ' lbl
-        Dim ch As Character = CType(CE.Player(playNo).UIObj, Character)
         If Form.EnableSpeech Then
             CE.Player(playNo).UIObj.Play("Speak")
             CE.Player(playNo).UIObj.Speak(mess)

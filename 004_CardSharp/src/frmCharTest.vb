@@ -1,5 +1,5 @@
 ''' <summary>
-''' Developer test form for two jobs: loading a character definition into picChar and playing its
+''' Developer test form for two uses: loading a character definition into picChar and playing its
 ''' animations, and building card images from the standard deck file and showing one by index.
 ''' </summary>
 Public Class frmCharTest

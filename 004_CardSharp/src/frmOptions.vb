@@ -92,9 +92,9 @@ Public Class frmOptions
         'char object will be first active object, then disposed when tab changes
         Dim c As Character
         Dim li As ListViewItem
-        Dim charfiles As String
-        charfiles = ClassLibrary.GenLib.AppPath & "\Chars"
-        For Each f As String In System.IO.Directory.GetFiles(charfiles)
+        Dim charsFolder As String
+        charsFolder = ClassLibrary.GenLib.AppPath & "\Chars"
+        For Each f As String In System.IO.Directory.GetFiles(charsFolder)
             'load file, add to list view as character
             If System.IO.Path.GetExtension(f) = ".xml" Then
                 c = New Character(Me.picPlayer)
@@ -157,11 +157,11 @@ Public Class frmOptions
             c.Visible = True
 
             'select voice
-            Dim a As String
+            Dim description As String
             Me.btnSpeechTest.Enabled = False
-            For Each a In Me.cbVoices.Items
-                If a.IndexOf(c.TTSVoice) >= 0 Then
-                    Me.cbVoices.SelectedItem = a
+            For Each description In Me.cbVoices.Items
+                If description.IndexOf(c.TTSVoice) >= 0 Then
+                    Me.cbVoices.SelectedItem = description
                     Me.btnSpeechTest.Enabled = True
                     Exit For
                 End If
