@@ -24,8 +24,8 @@ Public Class XMLFunctions
     End Enum
 
     ''' <summary>
-    ''' SLASH separates path steps in CreateNewNode, and COMMA separates the rectangle numbers in
-    ''' GetRectAttrib.
+    ''' SLASH separates path steps in CreateNewNode, and COMMA separates the point and rectangle
+    ''' numbers in GetPointAttrib and GetRectAttrib.
     ''' </summary>
     Private Const SLASH As Char = "/"c
     Private Const COMMA As Char = ","c
@@ -165,7 +165,7 @@ Public Class XMLFunctions
         Dim str As String, pos As Short
 
         str = GetAttrib(Node, attr)
-        pos = str.IndexOf(",")
+        pos = str.IndexOf(COMMA)
         ' Nothing for a Point structure is its default of (0,0), so a missing or malformed value
         ' reads as the origin.
         If pos < 0 Then Return (Nothing)     'Failed to find Attrib or invalid attr value
@@ -219,7 +219,6 @@ Public Class XMLFunctions
     Public Shared Function UpdateXMLData(ByRef XMLDoc As System.Xml.XmlDocument, _
             ByVal path As String, ByVal Value As String, Optional ByVal flag As Integer = 1) As Boolean
         Dim attr As String, newNode As XmlElement, node As XmlElement
-        Dim NodeList As XmlNodeList
         Dim pos As Integer
 
         Dim completed As Boolean = False
@@ -357,15 +356,15 @@ endupd:
         ' if passed the root node itself, return an empty path
         If Node Is RootNode Then GoTo endgetpath
 
-        ' careerino collects the path from the node upward, with each new step placed at the
+        ' partialPath collects the path from the node upward, with each new step placed at the
         ' front.
-        Dim careerino As String = ""
+        Dim partialPath As String = ""
         While Not (Node.ParentNode Is Nothing)     'Go back up the tree to the base
             ParentNode = Node.ParentNode
             ' ChildNodes counts nodes of every kind, text included, so an element with sibling
             ' text still gets an index such as [1], which selects the same element.
             If ParentNode.ChildNodes.Count = 1 Then
-                careerino = Node.LocalName & "/" & careerino    'If we are an only child, dont need a #
+                partialPath = Node.LocalName & "/" & partialPath    'If we are an only child, dont need a #
             Else
                 LevelNo = 1
                 For Each NodeChild In ParentNode.SelectNodes("*")
@@ -377,7 +376,7 @@ endupd:
                 ' The index is the 1-based position among siblings with the same name, in XPath
                 ' form. For <Root><Item/><Item><Name/></Item></Root>, a call for Name gives
                 ' "Item[2]/Name".
-                careerino = Node.LocalName & "[" & LevelNo & "]/" & careerino
+                partialPath = Node.LocalName & "[" & LevelNo & "]/" & partialPath
             End If
             Node = ParentNode
 
@@ -388,7 +387,7 @@ endupd:
 
         ' The slash left after the last step is trimmed off, giving a path relative to the root
         ' with no leading slash.
-        result = Left(careerino, Len(careerino) - 1)    'trim the last "/" off the end of the path
+        result = Left(partialPath, Len(partialPath) - 1)    'trim the last "/" off the end of the path
 endgetpath:
         Return (result)
     End Function    'GetPathOfNode
@@ -402,12 +401,12 @@ endgetpath:
         If colorstr.Length = 0 Then Return System.Drawing.Color.Empty
         ' The text is split on single spaces, so exactly three parts are read as R, G and B, and
         ' anything else is taken as a colour name.
-        Dim datay() As String = Split(colorstr, " ")
-        If UBound(datay) = 2 Then
+        Dim rgb() As String = Split(colorstr, " ")
+        If UBound(rgb) = 2 Then
             ' FromArgb gives full opacity, so "34 65 156" comes back with A=255; a non-numeric
             ' part makes CInt fail and a number outside 0 to 255 makes FromArgb raise an error,
             ' with nothing caught here.
-            Return (System.Drawing.Color.FromArgb(CInt(datay(0)), CInt(datay(1)), CInt(datay(2))))
+            Return (System.Drawing.Color.FromArgb(CInt(rgb(0)), CInt(rgb(1)), CInt(rgb(2))))
         Else
             ' An unknown name gives a colour whose ARGB value is 0, so ColorToString later writes
             ' "" for it.
