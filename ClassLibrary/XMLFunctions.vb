@@ -16,7 +16,7 @@ Public Class XMLFunctions
     Public Enum UpdFlag As Byte
         ''' <summary>
         ''' The members have the values 0, 1 and 2 in this order; UpdateXMLData takes the flag as an
-        ''' Integer and tests for 0 and 2, so the order must not change.
+        ''' Integer, so the order must not change.
         ''' </summary>
         MUST_EXIST          ' update existing element only; if it doesn't exist return False
         INSERT_NOT_FOUND    ' insert new element if it doesn't exist
@@ -217,7 +217,7 @@ Public Class XMLFunctions
     ' Returns True if the data was written.
     ' ===================================================================================================
     Public Shared Function UpdateXMLData(ByRef XMLDoc As System.Xml.XmlDocument, _
-            ByVal path As String, ByVal Value As String, Optional ByVal flag As Integer = 1) As Boolean
+            ByVal path As String, ByVal Value As String, Optional ByVal flag As Integer = UpdFlag.INSERT_NOT_FOUND) As Boolean
         Dim attr As String, newNode As XmlElement, node As XmlElement
         Dim pos As Integer
 
@@ -238,12 +238,12 @@ Public Class XMLFunctions
         If node Is Nothing Then
             ' With MUST_EXIST (0), a missing element ends here and the function returns False with
             ' nothing changed.
-            If flag = 0 Then GoTo endupd
+            If flag = UpdFlag.MUST_EXIST Then GoTo endupd
         Else
             ' With MUST_EXIST or INSERT_NOT_FOUND, an existing element is updated in place;
             ' INSERT_ALWAYS (2) falls through and creates another element even when one is already
             ' there.
-            If flag <> 2 Then
+            If flag <> UpdFlag.INSERT_ALWAYS Then
                 If Len(attr) Then
                     node.SetAttribute(attr, Value)
                 Else
