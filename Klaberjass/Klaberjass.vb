@@ -11,7 +11,8 @@ Public Class Klaberjass
 
     ''' <summary>
     ''' Suit of the card held in ce.LastCard when bidding begins. It is read on the first GetBid or
-    ''' GetFinalBid call of a hand and cleared by InitNewHand, so 0 means it has not been read yet.
+    ''' GetFinalBid call of a hand and cleared by InitNewHand, so Suit.None means it has not been read
+    ''' yet.
     ''' </summary>
     Dim InitialSuit As Suit
     ''' <summary>
@@ -59,7 +60,7 @@ Public Class Klaberjass
         Dim bestsuit As Suit
         Dim s As String
 
-        If Me.InitialSuit = 0 Then
+        If Me.InitialSuit = Suit.None Then
             Me.InitialSuit = ce.LastCard.Suit
         End If
         s = "PASS"
@@ -121,7 +122,7 @@ Public Class Klaberjass
         Dim index, player As Short
         Dim bid, finalbid As String
 
-        If Me.InitialSuit = 0 Then
+        If Me.InitialSuit = Suit.None Then
             Me.InitialSuit = ce.LastCard.Suit
         End If
 
